@@ -1,0 +1,14 @@
+#pragma warning disable
+
+namespace VelvaDex.My
+{
+    [System.ComponentModel.EditorBrowsable(System.ComponentModel.EditorBrowsableState.Never)]
+    [System.CodeDom.Compiler.GeneratedCode("MyTemplate", "8.0.0.0")]
+    internal class MyApplication : Microsoft.VisualBasic.ApplicationServices.ApplicationBase
+    {
+        [System.Diagnostics.DebuggerNonUserCode()]
+        public MyApplication() : base()
+        {
+        }
+    }
+}

@@ -1,0 +1,5 @@
+Imports SAP2000v16
+
+Partial Class ImportForm
+
+End Class

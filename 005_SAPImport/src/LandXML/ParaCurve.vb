@@ -1,0 +1,41 @@
+Imports SAPImport.Helper
+
+Namespace LandXML
+    Public Class ParaCurve
+        Inherits ProfilePart
+
+#Region "Properties"
+        Private m_Length As Double
+        Public Property Length() As Double
+            Get
+                Return m_Length
+            End Get
+            Set(ByVal value As Double)
+                m_Length = value
+            End Set
+        End Property
+#End Region
+
+#Region "Sub-routines"
+        Public Sub New()
+            Me.PartType = ProfilePartType.ParabolicCurve
+        End Sub
+
+        ''' <summary>
+        ''' Length and desc are read first because ReadElementContentAsString moves past the
+        ''' element. For example, the text "1200 85.4" gives Station 1200 and Elevation 85.4.
+        ''' </summary>
+        Public Sub ReadParaCurve(ByVal reader As System.Xml.XmlReader)
+            Me.m_Length = reader.GetAttribute("length", "")
+            Me.Desc = reader.GetAttribute("desc", "")
+
+            Dim coords As String = reader.ReadElementContentAsString
+            Dim aCoords() As String = coords.Split(" ")
+            Me.Station = aCoords(0)
+            Me.Elevation = aCoords(1)
+        End Sub
+
+#End Region
+
+    End Class
+End Namespace

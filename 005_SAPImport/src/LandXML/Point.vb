@@ -1,0 +1,276 @@
+Namespace LandXML
+    ''' <summary>
+    ''' Attributes shared by point elements. MustInherit, so only subclasses such as Point are
+    ''' created. The coordinates themselves live in the subclass.
+    ''' </summary>
+    Public MustInherit Class PointType
+        Private m_Name As String
+        Public Property Name() As String
+            Get
+                Return m_Name
+            End Get
+            Set(ByVal value As String)
+                m_Name = value
+            End Set
+        End Property
+
+        Private m_Desc As String
+        Public Property Desc() As String
+            Get
+                Return m_Desc
+            End Get
+            Set(ByVal value As String)
+                m_Desc = value
+            End Set
+        End Property
+
+        Private m_State As Helper.StateType
+        Public Property State() As Helper.StateType
+            Get
+                Return m_State
+            End Get
+            Set(ByVal value As Helper.StateType)
+                m_State = value
+            End Set
+        End Property
+
+        Private m_Code As String
+        Public Property Code() As String
+            Get
+                Return m_Code
+            End Get
+            Set(ByVal value As String)
+                m_Code = value
+            End Set
+        End Property
+
+        Private m_PntRef As String
+        Public Property PntRef() As String
+            Get
+                Return m_PntRef
+            End Get
+            Set(ByVal value As String)
+                m_PntRef = value
+            End Set
+        End Property
+
+        Private m_FeatureRef As String
+        Public Property FeatureRef() As String
+            Get
+                Return m_FeatureRef
+            End Get
+            Set(ByVal value As String)
+                m_FeatureRef = value
+            End Set
+        End Property
+
+        Private m_PointGeometry As Helper.PointGeometryType
+        Public Property PointGeometry() As Helper.PointGeometryType
+            Get
+                Return m_PointGeometry
+            End Get
+            Set(ByVal value As Helper.PointGeometryType)
+                m_PointGeometry = value
+            End Set
+        End Property
+
+        Private m_DTMAttribute As Helper.DTMAttributeType
+        Public Property DTMAttribute() As Helper.DTMAttributeType
+            Get
+                Return m_DTMAttribute
+            End Get
+            Set(ByVal value As Helper.DTMAttributeType)
+                m_DTMAttribute = value
+            End Set
+        End Property
+
+        Private m_TimeStamp As Date
+        Public Property TimeStamp() As Date
+            Get
+                Return m_TimeStamp
+            End Get
+            Set(ByVal value As Date)
+                m_TimeStamp = value
+            End Set
+        End Property
+
+        Private m_Role As Helper.SurveyRoleType
+        Public Property Role() As Helper.SurveyRoleType
+            Get
+                Return m_Role
+            End Get
+            Set(ByVal value As Helper.SurveyRoleType)
+                m_Role = value
+            End Set
+        End Property
+
+        Private m_DeterminedTimeStamp As Date
+        Public Property DeterminedTimeStamp() As Date
+            Get
+                Return m_DeterminedTimeStamp
+            End Get
+            Set(ByVal value As Date)
+                m_DeterminedTimeStamp = value
+            End Set
+        End Property
+
+        Private m_EllipsoidHeight As Double
+        Public Property EllipsoidHeight() As Double
+            Get
+                Return m_EllipsoidHeight
+            End Get
+            Set(ByVal value As Double)
+                m_EllipsoidHeight = value
+            End Set
+        End Property
+
+        Private m_Latitude As Double
+        Public Property Latitude() As Double
+            Get
+                Return m_Latitude
+            End Get
+            Set(ByVal value As Double)
+                m_Latitude = value
+            End Set
+        End Property
+
+        Private m_Longitude As Double
+        Public Property Longitude() As Double
+            Get
+                Return m_Longitude
+            End Get
+            Set(ByVal value As Double)
+                m_Longitude = value
+            End Set
+        End Property
+
+        Private m_Zone As String
+        Public Property Zone() As String
+            Get
+                Return m_Zone
+            End Get
+            Set(ByVal value As String)
+                m_Zone = value
+            End Set
+        End Property
+
+        Private m_NorthingStdError As Double
+        Public Property NorthingStdError() As Double
+            Get
+                Return m_NorthingStdError
+            End Get
+            Set(ByVal value As Double)
+                m_NorthingStdError = value
+            End Set
+        End Property
+
+        Private m_EastingStdError As Double
+        Public Property EastingStdError() As Double
+            Get
+                Return m_EastingStdError
+            End Get
+            Set(ByVal value As Double)
+                m_EastingStdError = value
+            End Set
+        End Property
+
+        Private m_ElevationStdError As Double
+        Public Property ElevationStdError() As Double
+            Get
+                Return m_ElevationStdError
+            End Get
+            Set(ByVal value As Double)
+                m_ElevationStdError = value
+            End Set
+        End Property
+    End Class
+
+    ''' <summary>
+    ''' A point element whose text content holds its coordinates, northing first.
+    ''' </summary>
+    Public Class Point
+        Inherits PointType
+
+        Private m_North As Double
+        Public Property North() As Double
+            Get
+                Return m_North
+            End Get
+            Set(ByVal value As Double)
+                m_North = value
+            End Set
+        End Property
+
+        Private m_East As Double
+        Public Property East() As Double
+            Get
+                Return m_East
+            End Get
+            Set(ByVal value As Double)
+                m_East = value
+            End Set
+        End Property
+
+        Private m_Elevation As Double
+        Public Property Elevation() As Double
+            Get
+                Return m_Elevation
+            End Get
+            Set(ByVal value As Double)
+                m_Elevation = value
+            End Set
+        End Property
+
+#Region "Sub-routines"
+        ''' <summary>
+        ''' Expects the reader on the point's start element. Every attribute is read before
+        ''' ReadElementContentAsString, because that call moves the reader past the end tag and the
+        ''' attributes are gone. On return the reader is on the node after the end tag.
+        ''' </summary>
+        Public Sub ReadPoint(ByVal reader As System.Xml.XmlReader)
+            Me.Name = reader.GetAttribute("name", "")
+            Me.Desc = reader.GetAttribute("desc", "")
+            Me.Code = reader.GetAttribute("code", "")
+            Me.State = Helper.GetStateType(reader.GetAttribute("state", ""))
+            Me.PntRef = reader.GetAttribute("pntRef", "")
+            ' XML attribute names are case-sensitive, so only this exact spelling is picked up.
+            Me.FeatureRef = reader.GetAttribute("featureref", "")
+            Me.PointGeometry = Helper.GetPointGeometryType(reader.GetAttribute("pointGeometry", ""))
+            Me.DTMAttribute = Helper.GetDTMAttributeType(reader.GetAttribute("DTMAttribute", ""))
+            ' VB treats Nothing as equal to an empty string here. A missing or empty attribute
+            ' therefore leaves TimeStamp at its previous value instead of failing the Date
+            ' conversion.
+            If reader.GetAttribute("timeStamp", "") <> Nothing Then _
+                Me.TimeStamp = reader.GetAttribute("timeStamp", "")
+            Me.Role = Helper.GetSurveyRoleType(reader.GetAttribute("role", ""))
+            If reader.GetAttribute("determinedTimeStamp", "") <> Nothing Then
+                Me.DeterminedTimeStamp = reader.GetAttribute("determinedTimeStamp", "")
+            End If
+            ' Numeric attributes go through VB's implicit conversion, which follows the current
+            ' culture's number format. Text that does not parse throws.
+            Me.EllipsoidHeight = reader.GetAttribute("ellipsoidHeight", "")
+            Me.Latitude = reader.GetAttribute("latitude", "")
+            Me.Longitude = reader.GetAttribute("longitude", "")
+            Me.Zone = reader.GetAttribute("zone", "")
+            Me.NorthingStdError = reader.GetAttribute("northingStdError", "")
+            Me.EastingStdError = reader.GetAttribute("eastingStdError", "")
+            Me.ElevationStdError = reader.GetAttribute("elevationStdError", "")
+
+            Dim coord As String = reader.ReadElementContentAsString
+            ' Values must be separated by single spaces. Repeated, leading or trailing spaces give
+            ' empty entries, and those fail conversion.
+            Dim temp() As String = coord.Split(" ")
+            ' Fewer than two values make temp(1) throw.
+            Me.m_North = temp(0)
+            Me.m_East = temp(1)
+            ' Elevation is set only when there are exactly three values. For example, "5000.0
+            ' 2000.0 12.5" gives North 5000, East 2000 and Elevation 12.5. With "5000.0 2000.0",
+            ' Elevation keeps its previous value, which is 0 on a new Point. Four or more values
+            ' also leave Elevation unchanged.
+            If temp.Count = 3 Then
+                Me.m_Elevation = temp(2)
+            End If
+        End Sub
+#End Region
+    End Class
+End Namespace
