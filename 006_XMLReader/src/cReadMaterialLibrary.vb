@@ -773,9 +773,9 @@ Public Class cReadMaterialLibrary
                                         sdef = ""
                                         IsDefaultMaterial = False
                                     ElseIf 0 = StrComp("standard", reader.Name.ToLower(), CompareMethod.Text) Then
-                                        'use the default values
-                                        cstocktemp = bstocktemp
-                                        cstockdef = bstockdef
+                                        ' cleared, so the next standard inherits from its own collection
+                                        cstocktemp = ""
+                                        cstockdef = ""
                                         ' The per-type default flags apply only inside the
                                         ' standard that set them.
                                         IsDefaultSteel = False
@@ -786,13 +786,13 @@ Public Class cReadMaterialLibrary
                                         IsDefaultRebar = False
                                         IsDefaultTendon = False
                                     ElseIf 0 = StrComp("collection", reader.Name.ToLower(), CompareMethod.Text) Then
-                                        'use the default values
-                                        bstocktemp = regiontemp
-                                        bstockdef = regiondef
+                                        ' cleared, so the next collection inherits from its own region
+                                        bstocktemp = ""
+                                        bstockdef = ""
                                     ElseIf 0 = StrComp("region", reader.Name.ToLower(), CompareMethod.Text) Then
-                                        'use the default values
-                                        regiontemp = lengthUnits
-                                        regiondef = forceUnits
+                                        ' cleared, so the next region inherits from the control
+                                        regiontemp = ""
+                                        regiondef = ""
                                         IsDefaultRegion = False
                                     End If
                                 End If

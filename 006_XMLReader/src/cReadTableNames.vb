@@ -104,7 +104,7 @@ Public Class cReadTableNames
             AddHandler settings.ValidationEventHandler, AddressOf ValidationCallBack
 
             'Create the reader for the file
-            Using reader As XmlReader = XmlReader.Create(FName, settings)
+            Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(FName, settings)
 
                 'Read the nodes
                 Do While (reader.Read())
