@@ -59,12 +59,13 @@ Public Class ConstraintDefTypeLinkDeformation : Inherits ConstraintDefinitionBas
         Dim intIndex As Integer = -1
         Dim PMax As Double? = Nothing
 
-        ' EndI takes the first row and stops. EndJ keeps the last row, and Max or Min keep the
-        ' first row holding the extreme. Example: 3, 7, 7, -2 picks rows 0, 3, 1 and 3.
+        ' EndI, or the empty Location the form stores for this type, takes the first row and stops.
+        ' EndJ keeps the last row, and Max or Min keep the first row holding the extreme. Example:
+        ' 3, 7, 7, -2 picks rows 0, 3, 1 and 3.
         For stepN As Integer = 0 To StepNum.Length - 1
             If FirstIteration = True Or StepNum(stepN) = 0 Then
                 Select Case Me.Location
-                    Case "EndI"
+                    Case "EndI", ""
                         intIndex = stepN
                         Exit For
                     Case "EndJ"

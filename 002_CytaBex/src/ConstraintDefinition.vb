@@ -168,6 +168,12 @@ Public Class ConstraintDefinitionCollection
         End Set
     End Property
 
+    Default Public ReadOnly Property Item(ByVal index As Integer) As ConstraintDefinitionBase
+        Get
+            Return _Data(index)
+        End Get
+    End Property
+
 #End Region
 
 #Region "Variable declarations"

@@ -28,6 +28,12 @@ Public Class LoadAssignmentCollection
         End Set
     End Property
 
+    Default Public ReadOnly Property Item(ByVal index As Integer) As LoadAssignment
+        Get
+            Return _Data(index)
+        End Get
+    End Property
+
     ''' <summary>
     ''' An empty array rather than Nothing, so Length and For Each work at once.
     ''' </summary>

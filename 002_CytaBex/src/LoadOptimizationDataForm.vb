@@ -595,10 +595,10 @@ Public Class LoadOptimizationDataForm
     '   "Type" or "Name" is changed.
     Private Sub ConstraintsGridView_CellValueChanged(ByVal sender As Object, ByVal e As System.Windows.Forms.DataGridViewCellEventArgs) Handles ConstraintsGridView.CellValueChanged
 
-        Dim column As eConstraintsGridViewColumns = ConstraintsGridView.CurrentCellAddress.X
-        Dim row As Integer = ConstraintsGridView.CurrentCellAddress.Y
+        Dim column As eConstraintsGridViewColumns = e.ColumnIndex
+        Dim row As Integer = e.RowIndex
 
-        'On edit of the CurrentCell
+        'On edit of the cell
         If column = eConstraintsGridViewColumns.TYPE Then
             UpdateConstraintsGridViewRow_Type(row)
         ElseIf column = eConstraintsGridViewColumns.NAME Then
@@ -990,6 +990,7 @@ Public Class LoadOptimizationDataForm
             If SFDiag.ShowDialog(Me) = Windows.Forms.DialogResult.OK Then
                 Dim filename As String = System.IO.Path.GetFileNameWithoutExtension(SFDiag.FileName)
                 _currentLOD.OutputFileName = filename
+                _currentLOD.OutputPath = System.IO.Path.GetDirectoryName(SFDiag.FileName)
                 Dim fs As System.IO.FileStream = SFDiag.OpenFile()
 
                 'Write data to the file

@@ -149,12 +149,12 @@ Public Class SapProcesses
         _logWriter.Flush()
         _reportWriter.Flush()
         Dim previousConstraintVals() As Double = Nothing
-        ' The loop keeps going while any of these holds: the case type equals "Static Linear" and
+        ' The loop keeps going while any of these holds: the case type equals "Linear Static" and
         ' this is the first iteration, the problem is not yet solved, the iteration cap is not
         ' passed, and no analysis has failed. A minimum-cost problem stops only when isFound = 1,
         ' so a stall (2) does not end it. The other problem types stop on either 1 or 2.
         Do While  _
-           (_LOD.BaseLoadCaseType = "Static Linear" And iterationNumber <= 1) Or _
+           (_LOD.BaseLoadCaseType = "Linear Static" And iterationNumber <= 1) Or _
            ((IsMinimumCostProblem And (Not isFound = 1)) Or (Not IsMinimumCostProblem And isFound < 1)) And _
            iterationNumber <= _LOD.MAXIMUM_ITERATIONS And _
            Not _TERMINATE_FLAG
