@@ -5,10 +5,10 @@ Imports System.Windows.Media.Media3D
 ''' </summary>
 ''' <remarks></remarks>
 Friend Class Vector3DCompare
-    Public Shared ReadOnly XAxis As Vector3D
-    Public Shared ReadOnly YAxis As Vector3D
-    Public Shared ReadOnly ZAxis As Vector3D
-    Public Shared ReadOnly mergeTolerance As Double
+    Public Shared ReadOnly XAxis As New Vector3D(1, 0, 0)
+    Public Shared ReadOnly YAxis As New Vector3D(0, 1, 0)
+    Public Shared ReadOnly ZAxis As New Vector3D(0, 0, 1)
+    Public Shared ReadOnly mergeTolerance As Double = PointCoordCompare.mergeTolerance
     ''' <summary>
     ''' Indicates whether a vector is of zero-length
     ''' </summary>

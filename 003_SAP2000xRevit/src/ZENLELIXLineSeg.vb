@@ -11,6 +11,41 @@ Friend Structure ZENLELIXLineSeg
     ''' </summary>
     Private mLine As ZenleLixLine3D
     Public mLength As Double
+
+    Sub New(ByVal p1 As Point3D, ByVal p2 As Point3D)
+        mLine = New ZenleLixLine3D(p1, p2)
+        mLength = (p2 - p1).Length
+    End Sub
+
+    Sub New(ByVal origin As Point3D, ByVal dir As Vector3D, ByVal length As Double)
+        mLine = New ZenleLixLine3D(origin, dir)
+        mLength = length
+    End Sub
+    ''' <summary>
+    ''' Intersects the segment with another one. Returns True when the two meet, at a crossing
+    ''' point or along a common stretch; pt is where they meet. doesIntersect is True only for a
+    ''' common stretch longer than tol, given in overlap, which runs the way seg runs, from the end
+    ''' nearer seg's origin.
+    ''' </summary>
+    Public Function IntersectWith(ByVal seg As ZENLELIXLineSeg, ByRef doesIntersect As Boolean, ByRef pt As Point3D, _
+        ByRef overlap As ZENLELIXLineSeg, ByVal tol As Double) As Boolean
+        doesIntersect = False
+        If Not IsColinearWith(seg, tol) Then
+            If Not mLine.IntersectWith(seg.mLine, pt, tol) Then Return False
+            Return IsOn(pt, tol) AndAlso seg.IsOn(pt, tol)
+        End If
+        '- Both segments as ranges along seg
+        Dim a As Double = seg.LocalX(Origin)
+        Dim b As Double = seg.LocalX(EndPoint)
+        Dim lo As Double = Math.Max(0, Math.Min(a, b))
+        Dim hi As Double = Math.Min(seg.mLength, Math.Max(a, b))
+        If hi < lo - tol Then Return False
+        pt = seg.PointFromX(lo)
+        If hi - lo <= tol Then Return True
+        overlap = New ZENLELIXLineSeg(pt, seg.Axis, hi - lo)
+        doesIntersect = True
+        Return True
+    End Function
     ''' <summary>
     ''' Function indicating whether the line segment is on a specified point
     ''' </summary>

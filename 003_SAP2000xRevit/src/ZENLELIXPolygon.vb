@@ -35,6 +35,35 @@ Friend Structure ZENLELIXPolygon
     ''' Array of the points of the Polygon
     ''' </summary>
     Private mPoints() As Point3D
+
+    ''' <summary>
+    ''' The normal follows the order of the points (counterclockwise seen from its tip); local X
+    ''' runs along the first edge.
+    ''' </summary>
+    Sub New(ByVal points() As Point3D)
+        mEmpty = points Is Nothing OrElse points.Length < 3
+        If mEmpty Then Return
+        '- Newell's normal: the sum of the edge cross products
+        Dim n As New Vector3D(0, 0, 0)
+        For i As Integer = 0 To points.Length - 1
+            Dim p As Point3D = points(i)
+            Dim q As Point3D = points((i + 1) Mod points.Length)
+            n += New Vector3D((p.Y - q.Y) * (p.Z + q.Z), (p.Z - q.Z) * (p.X + q.X), (p.X - q.X) * (p.Y + q.Y))
+        Next
+        n.Normalize()
+        mNormalAxis = n
+        Dim edge As Vector3D = points(1) - points(0)
+        mXAxis = edge - Vector3D.DotProduct(edge, n) * n
+        mXAxis.Normalize()
+        mYAxis = Vector3D.CrossProduct(n, mXAxis)
+        Dim origin As New Point3D(0, 0, 0)
+        mElevation = Vector3D.DotProduct(points(0) - origin, n)
+        ReDim mPoints(points.Length - 1)
+        For i As Integer = 0 To points.Length - 1
+            Dim v As Vector3D = points(i) - origin
+            mPoints(i) = New Point3D(Vector3D.DotProduct(v, mXAxis), Vector3D.DotProduct(v, mYAxis), 0)
+        Next
+    End Sub
     ''' <summary>
     ''' Area of the triangle defined by two points and the global origin
     ''' </summary>

@@ -438,7 +438,7 @@ Friend Class cEXRFile
             ' containsCaseNamedDead is already set for every case's ImportInSAP.
             For i = 1 To NumberRevitLoadCases
                 loadCase = RevitLoadCases(i)
-                If String.Compare(loadCase.Name(), "DEAD", True) = 0 Then
+                If String.Compare(loadCase.Name, "DEAD", True) = 0 Then
                     'we've found a case named DEAD
                     cRvtLoadCase.containsCaseNamedDead = True
                     Exit For
@@ -658,8 +658,8 @@ Friend Class cEXRFile
             Return False
         End If
 
-        If versionNo = 3 Then
-            'Version 3 reads point loads and line loads
+        If versionNo = 3 Or versionNo = 4 Then
+            'Version 3 reads point loads and line loads; version 4 only adds the cutoff levels
             readExrProgressBar.Visible = True
             'version
             templateName.textValue = ""

@@ -642,11 +642,11 @@ Friend Structure cRvtLine
 
         MatNo = mn
 
-        ' IR has seven entries, and the last one is left at 0 here.
+        ' IR is used from index 1, like the other exchange arrays, and entry 0 is left at 0 here.
         ReDim IR(0 To 6)
         For index = 0 To 5
-            If Not rI Is Nothing AndAlso rI(index) Then IR(index) += 1
-            If Not rJ Is Nothing AndAlso rJ(index) Then IR(index) += 2
+            If Not rI Is Nothing AndAlso rI(index) Then IR(index + 1) += 1
+            If Not rJ Is Nothing AndAlso rJ(index) Then IR(index + 1) += 2
         Next index
 
         ReDim AutoSections(0)

@@ -365,7 +365,8 @@ Structure cRvtSection
         Dim b, h, d As Double
         Dim b1, h1, h2, w, d1 As Double
         Dim t1, d2, w1 As Double
-        Select Case Type
+        ' Family names are matched in any case, metric ("M_") ones as their imperial twins.
+        Select Case UCase(Type).Replace("M_", "")
             Case "CONCRETE-RECTANGULAR-COLUMN", "CONCRETE-RECTANGULAR BEAM", "PLATE"
                 ' A missing dimension becomes -1.0 and is passed to SAP2000 as is.
                 b = If(numberParameters >= 1, parameters(1).DValue, -1.0)
@@ -557,7 +558,7 @@ Structure cRvtSection
     ReadOnly Property IsDefinedParametrically As Boolean
         Get
             ' Minimum parameter counts required by the matching cases of ImportLineSection.
-            Select Case Type
+            Select Case UCase(Type).Replace("M_", "")
                 Case "CONCRETE-RECTANGULAR-COLUMN", "CONCRETE-RECTANGULAR BEAM", "CONCRETE-SQUARE-COLUMN", _
                      "CONCRETE-ROUND-COLUMN", "ROUND BAR", "PLATE"
                     Return numberParameters >= 1

@@ -213,8 +213,9 @@ Friend Structure cRvtWall
         section.parameters = New cRvtParameter(1) {}
         section.parameters(1).SValue = propName
 
-        '- Gets the number of area objects
+        '- Gets the number of area objects: the outline, its curves from the lowest corner on
         numberAreas = 1
+        areas = {New rvtPlaneArea, New rvtPlaneArea(x, y, z)}
 
         '- Gets the SAP-specific structural Material number
         matNo = mn

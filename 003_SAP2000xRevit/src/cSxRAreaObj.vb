@@ -4,6 +4,21 @@ Imports SAP2000v16
 Partial Friend Class cSxRArea
 
     ''' <summary>
+    ''' The area's corner points in order, or Nothing when the points or their coordinates cannot
+    ''' be read.
+    ''' </summary>
+    Public Shared Function GetSAPPoints(ByVal model As cSapModel, ByVal name As String) As Point3D()
+        Dim n As Integer = 0
+        Dim pointNames() As String = Nothing
+        If model.AreaObj.GetPoints(name, n, pointNames) <> 0 OrElse pointNames Is Nothing Then Return Nothing
+        Dim pts(n - 1) As Point3D
+        For i As Integer = 0 To n - 1
+            If model.PointObj.GetCoordCartesian(pointNames(i), pts(i).X, pts(i).Y, pts(i).Z) <> 0 Then Return Nothing
+        Next
+        Return pts
+    End Function
+
+    ''' <summary>
     ''' Exceptions raised inside are caught and recorded as warnings, so every failure ends in a
     ''' warning and a normal return.
     ''' </summary>

@@ -216,15 +216,16 @@ Public Class Calculator
 
             'check for stand-alone M1 and M2
             For j = 1 To 2
-                ' Each M1 or M2 (any case) not directly followed by ( gets an empty () inserted
-                ' after it, so it parses as a function call on an empty set. An empty set
+                ' Each M1 or M2 (any case) not directly followed by ( and not inside a longer name
+                ' such as MM2IN or M2FT gets an empty () inserted after it, so it parses as a
+                ' function call on an empty set. An empty set
                 ' evaluates to 0, and SolveParenthesisSet accepts M1 and M2 only with a 0
                 ' argument. Example: 2*M1 becomes (2*M1()).
                 i = 1
                 Do
                     k = InStr(i, Formula, "M" & CStr(j), CompareMethod.Text)
                     If k > 0 Then
-                        If Mid(Formula, k + 2, 1) <> "(" Then
+                        If Mid(Formula, k + 2, 1) <> "(" And Not (Mid(Formula, k - 1, 1) Like "[A-Za-z]" Or Mid(Formula, k + 2, 1) Like "[A-Za-z]") Then
                             tempstring = Left(Formula, k + 1)
                             tempstring = tempstring & "()"
                             tempstring = tempstring & Right(Formula, Len(Formula) - k - 1)
@@ -1575,7 +1576,7 @@ SolveParenthesisSet105:
                                             ' Replace negative with -number
                                             Items2(k + 2) = -CDblX(Items2(k + 2))
                                         End If
-                                        items3(k1) = CDblX(Items2(k - 1)) ^ CDblX(Items2(k + 2))
+                                        items3(k1) = CDblX(items3(k1)) ^ CDblX(Items2(k + 2))
                                         k = k + 2
                                     Else
                                         Return False
@@ -1591,7 +1592,7 @@ SolveParenthesisSet105:
                                 Return False
                             Case Else
                                 If IsNumeric(Items2(k + 1)) And IsNumeric(Items2(k - 1)) Then
-                                    items3(k1) = Items2(k - 1) ^ Items2(k + 1)
+                                    items3(k1) = CDblX(items3(k1)) ^ CDblX(Items2(k + 1))
                                     k = k + 1
                                 Else
                                     Return False

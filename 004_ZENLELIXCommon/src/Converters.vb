@@ -134,6 +134,7 @@ Public Class cDataGridViewConverter
           Case cUnitAttribute.eCheckMax.None
         End Select
         'calc factor
+        fConversionFactor = 1 / xApplication.ObjectModel.CurrentDisplayUnitSet(UnitsType).ConversionFactor
         If fConversionFactor <= 0 Then fConversionFactor = DefaultFactor 'dont let user enter a 0 conversion factor, or a negative one either
         If UnitsType = cDisplayUnit.eType.UnitlessLong Then
           'unitless factor can only have an integer factor (no fractions allowed)

@@ -61,7 +61,7 @@ End Class
 ''' When the instance being edited is a cModelBase, conversions go to it by property name. Any
 ''' other instance uses the base TypeConverter.
 ''' </summary>
-Friend Class cComboBoxConverter : Inherits ComponentModel.TypeConverter
+Friend Class cComboBoxConverter : Inherits System.ComponentModel.TypeConverter
 
   Public Overrides Function CanConvertFrom(ByVal context As System.ComponentModel.ITypeDescriptorContext, _
                 ByVal sourceType As System.Type) As Boolean
@@ -145,13 +145,13 @@ Friend Class cComboBoxConverter : Inherits ComponentModel.TypeConverter
 
     ' iCount is the last filled index. -1 means nothing has been kept yet.
     Dim iCount As Integer = -1
-    Dim MyDescriptionAttribute As ComponentModel.DescriptionAttribute
+    Dim MyDescriptionAttribute As System.ComponentModel.DescriptionAttribute
 
     For Each MyName As String In EnumItemNames
       Dim FieldInfo As System.Reflection.FieldInfo = MyEnumType.GetField(MyName)
-      Dim MyAttributes() As Object = FieldInfo.GetCustomAttributes(GetType(ComponentModel.DescriptionAttribute), False)
+      Dim MyAttributes() As Object = FieldInfo.GetCustomAttributes(GetType(System.ComponentModel.DescriptionAttribute), False)
       If MyAttributes.Length > 0 Then
-        MyDescriptionAttribute = CType(MyAttributes(0), ComponentModel.DescriptionAttribute)
+        MyDescriptionAttribute = CType(MyAttributes(0), System.ComponentModel.DescriptionAttribute)
       Else
         MyDescriptionAttribute = Nothing
       End If

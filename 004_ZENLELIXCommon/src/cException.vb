@@ -117,5 +117,7 @@ Public Class cException
         <cException.cDescriptionAttribute("Item not contained in the collection")> NotContainedInCollection = 4
         <cException.cDescriptionAttribute("Illegal argument")> IllegalArgument = 5
         <cException.cDescriptionAttribute("Unknown error")> UnknownError = 6
+        <cException.cDescriptionAttribute("Invalid input")> InvalidInput = 7
+        <cException.cDescriptionAttribute("No content")> NoContent = 8
     End Enum
 End Class

@@ -216,7 +216,23 @@ Partial Public Class cGraph
         End If
 
         ' Runs for both copied and default charts, so every child object points back at this chart
-        ' as its container and not at the source. Children that are Nothing are skipped.
+        ' as its container and not at the source.
+        SetChildContainers()
+
+        ' Form, picture box and label references, plus the expanded-form flag, are cleared every
+        ' time. They are never taken from the source or kept from an earlier initialization.
+        m_SavedForm = Nothing
+        m_SavedPicBox = Nothing
+        m_SavedLblCoordinates = Nothing
+        m_SavedLblMaxMin = Nothing
+        m_ExpandedFormShowing = False
+    End Sub
+
+    ''' <summary>
+    ''' Points every child object back at this chart as its container; used after a copy and after
+    ''' Read. Children that are Nothing are skipped.
+    ''' </summary>
+    Private Sub SetChildContainers()
         If m_Title Is Nothing = False Then m_Title.Container = Me
         If m_Legend Is Nothing = False Then m_Legend.Container = Me
         If m_XAxis Is Nothing = False Then m_XAxis.Container = Me
@@ -229,14 +245,6 @@ Partial Public Class cGraph
         If m_GraphLine Is Nothing = False Then m_GraphLine.Container = Me
         If m_SavedAnnotation Is Nothing = False Then m_SavedAnnotation.Container = Me
         If m_GraphCrossHairCollection Is Nothing = False Then m_GraphCrossHairCollection.Container = Me
-
-        ' Form, picture box and label references, plus the expanded-form flag, are cleared every
-        ' time. They are never taken from the source or kept from an earlier initialization.
-        m_SavedForm = Nothing
-        m_SavedPicBox = Nothing
-        m_SavedLblCoordinates = Nothing
-        m_SavedLblMaxMin = Nothing
-        m_ExpandedFormShowing = False
     End Sub
 
 #Region " Property declarations "

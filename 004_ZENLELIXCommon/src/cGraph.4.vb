@@ -174,6 +174,131 @@ Partial Public Class cGraph
 #Region " Draw Axis Methods "
 
     ''' <summary>
+    ''' Draws a linear axis: ticks, numbers, the power of ten of the numbers (as "E+03") in
+    ''' AxisExponentRect when it is not 0, and the grid. When the secondary axis replaces the
+    ''' primary, its labels are drawn instead of numbers; when it is beside the primary and
+    ''' ShowSecondaryGridLinesWithPrimary is set, its values also get grid lines. User is
+    ''' GetPlotMaxMin's flag for a range set on the axis. The scale from ScaleAxisLinear is handed
+    ''' back through the ByRef parameters, with enough increments to reach MaxValue.
+    ''' </summary>
+    Private Function DrawAxisLinear(ByVal User As Boolean,
+                ByVal MinValue As Double, ByVal MaxValue As Double,
+                ByVal Axis As cGraphAxis,
+                ByVal g As System.Drawing.Graphics,
+                ByVal IsXAxis As Boolean,
+                ByVal AxisExponentRect As System.Drawing.Rectangle, ByVal AxisDataRect As System.Drawing.Rectangle, ByVal PlotRect As System.Drawing.Rectangle, ByVal m_SpacePixels As Int32,
+                ByRef StartValue As Double, ByRef NumberIncrements As Int32, ByRef Increment As Double) As Boolean
+
+        Dim i As Int32
+        Dim MyString As New System.Drawing.StringFormat()
+        Dim MyPen As System.Drawing.Pen
+        Dim MySize As System.Drawing.SizeF
+        Dim MyBrush As System.Drawing.Brush
+        Dim Exponent, NumDecimals As Int32
+        Dim FormatString As String = "0."
+
+        Me.ScaleAxisLinear(User, MinValue, MaxValue, Axis, g, PlotRect, IsXAxis, StartValue, NumberIncrements, Increment)
+        If Increment <= 0 Then Increment = 1
+        Dim Slop As Double = 0.000001 * Math.Max(Math.Abs(MaxValue - MinValue), Increment)
+        Do While StartValue + NumberIncrements * Increment < MaxValue - Slop
+            NumberIncrements += 1
+        Loop
+        Do While NumberIncrements > 1 AndAlso StartValue + (NumberIncrements - 1) * Increment >= MaxValue - Slop
+            NumberIncrements -= 1
+        Loop
+        Dim AxisStart As Double = StartValue
+        Dim EndValue As Double = StartValue + NumberIncrements * Increment
+
+        ' Position of a value along the rectangle, from its left or bottom edge.
+        Dim ToPixel = Function(Value As Double, Rect As System.Drawing.Rectangle) As Int32
+                          If IsXAxis Then Return CInt(Rect.X + (Value - AxisStart) / (EndValue - AxisStart) * Rect.Width)
+                          Return CInt(Rect.Y + Rect.Height - (Value - AxisStart) / (EndValue - AxisStart) * Rect.Height)
+                      End Function
+        Dim DrawGridLine = Sub(Pixel As Int32)
+                               If IsXAxis Then
+                                   g.DrawLine(MyPen, Pixel, PlotRect.Y, Pixel, PlotRect.Y + PlotRect.Height)
+                               Else
+                                   g.DrawLine(MyPen, PlotRect.X, Pixel, PlotRect.X + PlotRect.Width, Pixel)
+                               End If
+                           End Sub
+        ' Draws the tick at a value and its text, below the tick on the X axis and left of it on
+        ' the Y axis.
+        Dim DrawTick = Sub(Value As Double, Text As String, TicLength As Int32, MyFont As System.Drawing.Font)
+                           Dim p As Int32 = ToPixel(Value, AxisDataRect)
+                           MySize = g.MeasureString(Text, MyFont)
+                           If IsXAxis Then
+                               g.DrawLine(MyPen, p, AxisDataRect.Y, p, AxisDataRect.Y + TicLength)
+                               MyString.Alignment = System.Drawing.StringAlignment.Center
+                               g.DrawString(Text, MyFont, MyBrush, p, CSng(AxisDataRect.Y + TicLength + m_SpacePixels / 2), MyString)
+                           Else
+                               Dim x2 As Int32 = AxisDataRect.X + AxisDataRect.Width
+                               g.DrawLine(MyPen, x2 - TicLength, p, x2, p)
+                               MyString.Alignment = System.Drawing.StringAlignment.Far
+                               g.DrawString(Text, MyFont, MyBrush, CInt(x2 - TicLength - m_SpacePixels / 2), CInt(p - MySize.Height / 2), MyString)
+                           End If
+                       End Sub
+
+        If Axis.SecondaryAxis.ReplacesPrimaryAxis Then
+            Dim MyData As cGraphSecondaryAxisData
+            If Axis.SecondaryAxis.Visible Then
+                MyPen = New System.Drawing.Pen(Axis.SecondaryAxis.AxisScaleTextColor)
+                MyBrush = New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
+                For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
+                    MyData = CType(Axis.SecondaryAxis.AxisData.Item(i), cGraphSecondaryAxisData)
+                    If MyData.AxisValue >= StartValue - Slop And MyData.AxisValue <= EndValue + Slop Then
+                        DrawTick(MyData.AxisValue, MyData.TextValue, Axis.SecondaryAxis.TicLength, Axis.SecondaryAxis.AxisScaleFont)
+                    End If
+                Next i
+            End If
+            If Axis.GridVisible Then
+                MyPen = New System.Drawing.Pen(Me.m_GridLineColor)
+                For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
+                    MyData = CType(Axis.SecondaryAxis.AxisData.Item(i), cGraphSecondaryAxisData)
+                    If MyData.AxisValue >= StartValue - Slop And MyData.AxisValue <= EndValue + Slop Then DrawGridLine(ToPixel(MyData.AxisValue, PlotRect))
+                Next i
+            End If
+            Return True
+        End If
+
+        ' Numbers are shown divided by a power of ten that is a multiple of 3, with enough
+        ' decimals to tell the increments apart.
+        Me.GetAxisExponent(StartValue, EndValue, 3, Exponent, NumDecimals, FormatString)
+        Dim Scale As Double = 10.0# ^ Exponent
+        Dim IncrementDecimals As Int32 = CInt(-Math.Floor(Math.Log10(Increment / Scale) + 0.000001))
+        If IncrementDecimals > NumDecimals Then FormatString &= New String("0"c, IncrementDecimals - NumDecimals)
+
+        If Axis.Visible Then
+            MyPen = New System.Drawing.Pen(Axis.AxisScaleTextColor)
+            MyBrush = New System.Drawing.SolidBrush(Axis.AxisScaleTextColor)
+            For i = 0 To NumberIncrements
+                Dim Value As Double = StartValue + i * Increment
+                If Math.Abs(Value) < Slop Then Value = 0
+                DrawTick(Value, (Value / Scale).ToString(FormatString), Axis.TicLength, Axis.AxisScaleFont)
+            Next i
+            If Exponent <> 0 Then
+                MyString.Alignment = System.Drawing.StringAlignment.Near
+                g.DrawString("E" & Exponent.ToString("+00;-00"), Axis.AxisScaleFont, MyBrush, AxisExponentRect.X, AxisExponentRect.Y, MyString)
+            End If
+        End If
+
+        If Axis.GridVisible Then
+            MyPen = New System.Drawing.Pen(Me.m_GridLineColor)
+            For i = 0 To NumberIncrements
+                DrawGridLine(ToPixel(StartValue + i * Increment, PlotRect))
+            Next i
+            If Axis.SecondaryAxis.Visible And m_ShowSecondaryGridLinesWithPrimary Then
+                For i = 0 To Axis.SecondaryAxis.AxisData.Count - 1
+                    Dim MyData As cGraphSecondaryAxisData = CType(Axis.SecondaryAxis.AxisData.Item(i), cGraphSecondaryAxisData)
+                    If MyData.AxisValue >= StartValue - Slop And MyData.AxisValue <= EndValue + Slop Then DrawGridLine(ToPixel(MyData.AxisValue, PlotRect))
+                Next i
+            End If
+        End If
+
+        Return True
+
+    End Function
+
+    ''' <summary>
     ''' Draws a logarithmic axis: its ticks, labels and grid. When the secondary axis replaces the
     ''' primary, its custom labels are drawn instead of decade labels. The scale from ScaleAxisLog
     ''' is handed back through the ByRef parameters. Inside this method m_SpacePixels is the

@@ -344,6 +344,13 @@ Partial Public Class cGraph
 #Region "Handles"
 
 
+    ''' <summary>
+    ''' Shows the cursor over the picture box.
+    ''' </summary>
+    Private Sub SetScreenMousePointer(ByVal MyCursor As Cursor)
+        If m_PicBox IsNot Nothing Then m_PicBox.Cursor = MyCursor
+    End Sub
+
     Private Sub picBox_MouseDown(ByVal sender As Object, _
                                  ByVal e As System.Windows.Forms.MouseEventArgs) Handles m_PicBox.MouseDown
         Dim PlotFunctionIndex As Integer = 0
@@ -399,6 +406,11 @@ Partial Public Class cGraph
                     m_SavedAnnotationVerticalCoordinate = .TextAnchorVerticalCoordinate
                 End If
             End With
+            ' The background is rebuilt once without the dragged annotation, which the
+            ' foreground then draws where the mouse takes it.
+            m_SavingBitmapForAnnotationDrag = True
+            DrawNow(True)
+            m_SavingBitmapForAnnotationDrag = False
 
         Else
             'left button going down to start or continue zoom
@@ -778,6 +790,7 @@ Partial Public Class cGraph
         'this sub should be called immediately after the sub New
         '    and before any other subs are called
         m_Form = MyForm
+        If m_PopupMenu Is Nothing Then CreateMenuAndPrintObjects()
     End Sub
     Public Sub SetPictureBox(ByRef picBox As PictureBox)
         m_PicBox = picBox

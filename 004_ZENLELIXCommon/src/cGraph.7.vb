@@ -347,8 +347,8 @@ Partial Public Class cGraph
 #Region " Event handlers "
 
     Private Sub picBox_Resize(ByVal sender As Object, ByVal e As System.EventArgs) Handles m_PicBox.Resize
-        'Redraw the graph
-        DrawNow(False, False)
+        'Redraw the graph, background included, at the new size
+        DrawNow(True)
     End Sub
 
 #End Region
@@ -468,9 +468,9 @@ Partial Public Class cGraph
                                         If Me.m_SnapToFunctionLineType = eSnapToFunctionLineType.LineAndPoints Then
                                             Snap = True
                                         End If
+                                    ElseIf Me.m_SnapToFunctionLineDirection = eSnapToFunctionLineDirection.Horizontal AndAlso Me.m_SnapToFunctionLineType = eSnapToFunctionLineType.LineAndPoints AndAlso Me.m_SnapToFunctionLinePointType = eSnapToFunctionLinePointType.ToMouseCursor Then
+                                        Snap = True
                                     End If
-                                ElseIf Me.m_SnapToFunctionLineDirection = eSnapToFunctionLineDirection.Horizontal AndAlso Me.m_SnapToFunctionLineType = eSnapToFunctionLineType.LineAndPoints AndAlso Me.m_SnapToFunctionLinePointType = eSnapToFunctionLinePointType.ToMouseCursor Then
-                                    Snap = True
                                 End If
 
                                 If Snap Then

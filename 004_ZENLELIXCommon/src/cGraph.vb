@@ -172,7 +172,7 @@ Imports System.ComponentModel
     Private m_FormIcon As Icon
 
     Private WithEvents m_PopupMenu As ContextMenuStrip
-    Private WithEvents m_MenuPropertyGrid As ToolStripItem
+    Private WithEvents m_MenuPropertyGrid As ToolStripMenuItem
     Private m_MenuSeparator1 As ToolStripItem
     Private WithEvents m_MenuResizableGraph As ToolStripItem
     Private m_MenuSeparator2 As ToolStripItem
@@ -236,18 +236,28 @@ Imports System.ComponentModel
         Me.Legend.Visible = LegendVisible
         Me.Title.Text = TitleLabel
 
-        ' VB string equality treats Nothing as equal to "", so both an omitted title and a
-        ' Nothing title hide the title.
-        If Me.Title.Text = "" Then Me.Title.Visible = False
+        ' A title is shown only when it has text. VB string equality treats Nothing as equal to
+        ' "", so both an omitted title and a Nothing title hide the title.
+        Me.Title.Visible = (Me.Title.Text <> "")
 
         m_XAxis.Label.Text = HorizontalLabel
-        ' An axis with no label text is hidden, so it draws no empty label.
-        If m_XAxis.Label.Text = "" Then m_XAxis.Label.Visible = False
+        ' An axis label shows when it has text; with none it is hidden, so it draws no empty label.
+        m_XAxis.Label.Visible = (m_XAxis.Label.Text <> "")
         m_XAxis.AxisType = HorizontalAxisType
 
         m_YAxis.Label.Text = VerticalLabel
-        If m_YAxis.Label.Text = "" Then m_YAxis.Label.Visible = False
+        m_YAxis.Label.Visible = (m_YAxis.Label.Text <> "")
         m_YAxis.AxisType = VerticalAxisType
+
+        CreateMenuAndPrintObjects()
+
+    End Sub  'New
+
+    ''' <summary>
+    ''' Builds the print document, its dialogs and the popup menu. The form constructor runs it, and
+    ''' SetForm runs it for a graph made any other way (New(), Read, Clone).
+    ''' </summary>
+    Private Sub CreateMenuAndPrintObjects()
 
         ' The print document is created before the page setup dialog is bound to it. Settings
         ' chosen in Print Setup then apply to the same document used for printing.
@@ -264,7 +274,7 @@ Imports System.ComponentModel
 
         ' Each item is added in the order it appears in the right-click menu. Menu items are
         ' WithEvents, so assigning them here connects their click handlers.
-        m_MenuPropertyGrid = m_PopupMenu.Items.Add("Show Property &Grid...")
+        m_MenuPropertyGrid = DirectCast(m_PopupMenu.Items.Add("Show Property &Grid..."), ToolStripMenuItem)
         ' Adding the text "-" to a ToolStrip item collection creates a separator rather than a
         ' clickable item.
         m_MenuSeparator1 = m_PopupMenu.Items.Add("-")
@@ -282,7 +292,7 @@ Imports System.ComponentModel
         m_MenuSeparator6 = m_PopupMenu.Items.Add("-")
         m_MenuRefresh = m_PopupMenu.Items.Add("Refresh")
 
-    End Sub  'New
+    End Sub  'CreateMenuAndPrintObjects
 
     ''' <summary>
     ''' This constructor does not call Initialize or create the print document and menu. All of

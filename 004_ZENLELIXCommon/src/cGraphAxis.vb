@@ -7,7 +7,7 @@ Imports System.Drawing.Design
 ''' Axis settings shown in the property grid. The type converter both orders the properties and
 ''' turns the axis into its label text.
 ''' </summary>
-<TypeConverter(GetType(PropertyNameSorter))> _
+<TypeConverter(GetType(cGraphAxis.PropertyNameSorter))> _
 Public Class cGraphAxis
     Inherits cModelBase
 
@@ -467,6 +467,10 @@ Public Class cGraphAxis
             .ReadEnd()
 
         End With 'stream
+
+        ' The label and secondary axis read above are new objects; point them back at this axis.
+        If Not m_Label Is Nothing Then m_Label.Container = Me
+        If Not m_SecondaryAxis Is Nothing Then m_SecondaryAxis.Container = Me
 
     End Sub
 

@@ -6,7 +6,7 @@ Imports ZENLELIX.Windows
 ''' Frame line settings for a graph. In the grid the row shows only the yes/no visibility, and
 ''' it expands to show colour and width.
 ''' </summary>
-<TypeConverter(GetType(BorderConverter))> _
+<TypeConverter(GetType(cGraphBorder.BorderConverter))> _
 Public Class cGraphBorder
     Inherits cModelBase
 

@@ -256,6 +256,7 @@ Partial Public Class cGraphLegend
                 .Read("m_IsFixedWidth", Me.m_IsFixedWidth)
                 .Read("m_FixedWidthInPixels", Me.m_FixedWidthInPixels)
                 .Read("m_IsOverlappingGraph", Me.m_IsOverlappingGraph)
+                .Read("m_HeaderVisible", Me.m_HeaderVisible)
             Else
                 Throw New cException(cException.eType.UnknownVersion)
             End If
@@ -286,6 +287,7 @@ Partial Public Class cGraphLegend
             .Write("m_IsFixedWidth", Me.m_IsFixedWidth)
             .Write("m_FixedWidthInPixels", Me.m_FixedWidthInPixels)
             .Write("m_IsOverlappingGraph", Me.m_IsOverlappingGraph)
+            .Write("m_HeaderVisible", Me.m_HeaderVisible)
             .WriteEnd()
         End With
 

@@ -320,6 +320,8 @@ Partial Public Class cGraphPlotFunction
       End If
       .ReadEnd()
     End With
+    ' The point collection read above is a new object; point it back at this function.
+    If (m_PlotPoints IsNot Nothing) Then m_PlotPoints.Container = Me
   End Sub
   Public Overrides Sub Write(ByVal stream As IStreamWrite)
     If (stream Is Nothing) Then Throw New cException(cException.eType.NullPointer)

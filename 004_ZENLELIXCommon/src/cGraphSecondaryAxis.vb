@@ -152,6 +152,10 @@ Public Class cGraphSecondaryAxis
             .ReadEnd()
         End With
 
+        ' The label and data read above are new objects; point them back at this axis.
+        If m_Label Is Nothing = False Then m_Label.Container = Me
+        If m_AxisData Is Nothing = False Then m_AxisData.Container = Me
+
     End Sub
 
 #End Region

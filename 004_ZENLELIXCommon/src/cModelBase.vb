@@ -424,8 +424,10 @@ Public MustInherit Class cModelBase 'Inherits System.ComponentModel.ExpandableOb
                 'Get the browsable attribute
                 MyBrowsableAttribute = TryCast(MyPropertyDescriptor.Attributes(GetType(BrowsableAttribute)), BrowsableAttribute)
                 If MyBrowsableAttribute IsNot Nothing Then
-                    'Access the value field holding browsable
+                    'Access the value field holding browsable ("browsable" on .NET Framework, the
+                    'auto-property's backing field on Mono)
                     MyField = MyBrowsableAttribute.GetType.GetField("Browsable", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.IgnoreCase)
+                    If MyField Is Nothing Then MyField = MyBrowsableAttribute.GetType.GetField("<Browsable>k__BackingField", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic)
                     If MyField IsNot Nothing Then
                         'Set the value
                         MyField.SetValue(MyBrowsableAttribute, Value)

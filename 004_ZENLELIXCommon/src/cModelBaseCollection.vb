@@ -282,7 +282,6 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
 #Region " IEnumerable "
     Public Function GetEnumeratorGeneric() As System.Collections.Generic.IEnumerator(Of T)
         GetEnumeratorGeneric = CType(m_Data.GetEnumerator(), Global.System.Collections.Generic.IEnumerator(Of T))
-        GetEnumeratorGeneric.MoveNext()
     End Function
 
     Private Function GetEnumerator1() As Global.System.Collections.Generic.IEnumerator(Of T) Implements Global.System.Collections.Generic.IEnumerable(Of T).GetEnumerator
@@ -291,7 +290,6 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
 
     Public Function GetEnumerator() As System.Collections.IEnumerator Implements System.Collections.IEnumerable.GetEnumerator
         GetEnumerator = m_Data.GetEnumerator
-        GetEnumerator.MoveNext()
     End Function
 #End Region
 

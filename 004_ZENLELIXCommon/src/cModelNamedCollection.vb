@@ -220,7 +220,7 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
         Get
             Dim Index As Integer
             Index = GetIndex(name)
-            If Index > 0 Then
+            If Index >= 0 Then
                 Return Me.Item(Index)
             Else
                 Return Nothing

@@ -5,11 +5,10 @@ Friend Class cObjectFactory
         NewModelObject _
         (ByVal classType As String) As cModelBase
 
-        ' The type name must resolve through Type.GetType: a plain name is searched only in the
-        ' calling assembly and mscorlib. An unresolved name gives Nothing and CreateInstance
-        ' throws. The type needs a public parameterless constructor, and a type that is not a
-        ' cModelBase fails the DirectCast.
-        Return DirectCast(Activator.CreateInstance(System.Type.GetType(classType)), cModelBase)
+        ' The type name is resolved by FindType. An unresolved name gives Nothing and
+        ' CreateInstance throws. The type needs a public parameterless constructor, and a type
+        ' that is not a cModelBase fails the DirectCast.
+        Return DirectCast(Activator.CreateInstance(FindType(classType)), cModelBase)
 
     End Function
 
@@ -17,7 +16,7 @@ Friend Class cObjectFactory
         NewModelObject(Of T As cModelBase) _
         (ByVal classType As String, ByRef value As T)
 
-        value = DirectCast(Activator.CreateInstance(System.Type.GetType(classType)), T)
+        value = DirectCast(Activator.CreateInstance(FindType(classType)), T)
 
     End Sub
 #End Region
@@ -27,7 +26,7 @@ Friend Class cObjectFactory
         NewUtilityObject _
         (ByVal classType As String) As cUtilityBase
 
-        Return DirectCast(Activator.CreateInstance(System.Type.GetType(classType)), cUtilityBase)
+        Return DirectCast(Activator.CreateInstance(FindType(classType)), cUtilityBase)
 
     End Function
 
@@ -35,18 +34,30 @@ Friend Class cObjectFactory
         NewUtilityObject(Of T As cUtilityBase) _
         (ByVal classType As String, ByRef value As T)
 
-        value = DirectCast(Activator.CreateInstance(System.Type.GetType(classType)), T)
+        value = DirectCast(Activator.CreateInstance(FindType(classType)), T)
 
     End Sub
 
 #End Region
+
+    ''' <summary>
+    ''' A full type name as the streams write it (Type.ToString), looked up in this library and
+    ''' mscorlib, then in every loaded assembly, so a caller's own model classes are found too.
+    ''' </summary>
+    Private Shared Function FindType(ByVal classType As String) As System.Type
+        If System.Type.GetType(classType) IsNot Nothing Then Return System.Type.GetType(classType)
+        For Each MyAssembly As System.Reflection.Assembly In AppDomain.CurrentDomain.GetAssemblies()
+            If MyAssembly.GetType(classType) IsNot Nothing Then Return MyAssembly.GetType(classType)
+        Next
+        Return Nothing
+    End Function
 
 #Region "Any object factory "
     Public Shared Function _
         NewObjectAny _
         (ByVal classType As String) As Object
 
-        Return Activator.CreateInstance(System.Type.GetType(classType))
+        Return Activator.CreateInstance(FindType(classType))
 
     End Function
 

@@ -489,8 +489,9 @@ Public Class cXMLStream
         Public Overrides Sub Read(ByVal itemTag As String, ByRef value As String)
             value = m_Reader.ReadElementContentAsString()
             m_Reader.MoveToContent()
-            ' The object marker text becomes Nothing here.
-            If value.CompareTo(NothingObject) = 0 Then
+            ' The string marker text becomes Nothing here; the object marker is left for the object
+            ' readers to compare.
+            If value.CompareTo(NothingString) = 0 Then
                 value = Nothing
             End If
         End Sub
@@ -508,6 +509,7 @@ Public Class cXMLStream
         End Property
         Public ReadOnly Property Data() As System.IO.MemoryStream
             Get
+                m_Writer.Flush()
                 m_Stream.Seek(0, System.IO.SeekOrigin.Begin)
                 Return m_Stream
             End Get

@@ -199,8 +199,10 @@ Public Class cTextBoxDataBinding
           End If
       End Select
 
-      ' A factor of zero or less means no scaling. For example, with a factor of 1, an entry of
-      ' 2.5 is stored as 2.5.
+      ' Display units to database units, as cGlobalConverter does: with a ConversionFactor of
+      ' 1000 (m shown as mm), an entry of 2500 is stored as 2.5. A factor of zero or less means
+      ' no scaling.
+      UnitsFactor = 1 / xApplication.ObjectModel.CurrentDisplayUnitSet(Units).ConversionFactor
       If UnitsFactor <= 0 Then
         UnitsFactor = 1
       End If

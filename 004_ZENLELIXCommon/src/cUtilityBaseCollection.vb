@@ -281,7 +281,6 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
         GetEnumeratorGeneric() As IEnumerator(Of T)
 
         Dim anEnumerator As IEnumerator(Of T) = m_Data.GetEnumerator()
-        anEnumerator.MoveNext()
         Return anEnumerator
 
     End Function
@@ -299,7 +298,6 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
         Implements IEnumerable.GetEnumerator
 
         Dim anEnumerator As IEnumerator = m_Data.GetEnumerator()
-        anEnumerator.MoveNext()
         Return anEnumerator
 
     End Function

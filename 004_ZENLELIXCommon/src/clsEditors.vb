@@ -393,10 +393,10 @@ Public Class cCalculatorEditor
     Next propertyAttribute
     '---
     If cDisplayUnit.UnitsTypeIsText(displayUnitsToUse) Then Return value
-    ' The context's runtime type is compared by name because that grid entry class is internal to
-    ' Windows Forms. Only then is the value converted to display units; any other context feeds
-    ' the raw value.
-    If StrComp(context.GetType.ToString, "System.Windows.Forms.PropertyGridInternal.PropertyDescriptorGridEntry", CompareMethod.Text) = 0 Then
+    ' In a property grid the context is the grid entry (a GridItem, whose class is internal to
+    ' Windows Forms). Only then is the value converted to display units, and the result back to
+    ' database units below; any other context feeds and takes the raw value.
+    If TypeOf context Is GridItem Then
       xApplication.Calculator.Settings.CalculatorInput = xMath.CDblX(cDisplayUnit.GetDisplayValue(xMath.CDblX(CStr(value)), displayUnitsToUse))
     Else
       xApplication.Calculator.Settings.CalculatorInput = xMath.CDblX(CStr(value))
@@ -411,6 +411,8 @@ Public Class cCalculatorEditor
         Dim lng As Double = xMath.CDblX(xApplication.Calculator.Settings.CalculatorResult)
         xApplication.Calculator.Settings.CalculatorResult = CStr(xMath.SetDoubleToInt32(lng))
         objValue = xMath.CLngX(xApplication.Calculator.Settings.CalculatorResult)
+      ElseIf TypeOf context Is GridItem Then
+        objValue = cDisplayUnit.SetDisplayValue(xApplication.Calculator.Settings.CalculatorResult, displayUnitsToUse)
       Else
         objValue = xMath.CDblX(xApplication.Calculator.Settings.CalculatorResult)
       End If

@@ -129,7 +129,7 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
                 m_CurrentIndex = i
 
                 ' Show the properties inside the group box (typically the index of the current property)
-                GroupBox3.Text = "Item:" & System.String.Empty & Space(2) & Left(CStr(ListBox1.Items.Item(ListBox1.SelectedIndex)), 20)
+                GroupBox3.Text = "Item:" & System.String.Empty & Space(2) & Strings.Left(CStr(ListBox1.Items.Item(ListBox1.SelectedIndex)), 20)
 
                 ' The following allows you to capture when the properties change in PropertyGrid1:
                 Try

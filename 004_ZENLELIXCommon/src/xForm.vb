@@ -738,21 +738,14 @@ Public Class xForm
     ''' and 144 DPI gives 1.5. They are read once, so a later DPI change is not picked up.
     ''' </summary>
     Public Shared Function InitializeDPIScale() As Boolean
-        ' http://support.microsoft.com/kb/125681
-        Const LOGPIXELSX As Integer = 88 'Logical pixels/inch in X
-        Const LOGPIXELSY As Integer = 90 'Logical pixels/inch in Y
-
+        ' The screen's Graphics gives its logical pixels per inch.
         Dim myDPIScaleX As Double
         Dim myDPIScaleY As Double
-        Dim myDC As Integer
 
-        myDC = GetDC(0)
-
-        myDPIScaleX = CDbl(GetDeviceCaps(myDC, LOGPIXELSX) / 96)
-        myDPIScaleY = CDbl(GetDeviceCaps(myDC, LOGPIXELSY) / 96)
-
-        ' The screen DC from GetDC must be released once the values are read.
-        ReleaseDC(0, myDC)
+        Using myGraphics As System.Drawing.Graphics = System.Drawing.Graphics.FromHwnd(IntPtr.Zero)
+            myDPIScaleX = myGraphics.DpiX / 96
+            myDPIScaleY = myGraphics.DpiY / 96
+        End Using
 
         m_dpi_ScaleX = myDPIScaleX
         m_dpi_ScaleY = myDPIScaleY
@@ -1168,7 +1161,7 @@ Public Class xForm
         Dim p As PropertyInfo = MyType.GetProperty(PropertyName)
         If p IsNot Nothing Then
 
-            Dim descriptor As ComponentModel.PropertyDescriptor = TypeDescriptor.GetProperties(MyType)(p.Name)
+            Dim descriptor As System.ComponentModel.PropertyDescriptor = TypeDescriptor.GetProperties(MyType)(p.Name)
             If descriptor IsNot Nothing Then
 
                 Dim uAttr As cUnitAttribute = TryCast(descriptor.Attributes(GetType(cUnitAttribute)), cUnitAttribute)
@@ -1285,8 +1278,8 @@ Public Class xForm
 
         For Each Attrib In AttribCollection
 
-            If TypeOf Attrib Is ComponentModel.DisplayNameAttribute Then
-                Dim myAttr As ComponentModel.DisplayNameAttribute = DirectCast(Attrib, ComponentModel.DisplayNameAttribute)
+            If TypeOf Attrib Is System.ComponentModel.DisplayNameAttribute Then
+                Dim myAttr As System.ComponentModel.DisplayNameAttribute = DirectCast(Attrib, System.ComponentModel.DisplayNameAttribute)
                 PropertyNameWithUnits = myAttr.DisplayName
                 PropertyToolTipForUnits = ""
                 Return myAttr.DisplayName
@@ -1339,16 +1332,16 @@ Public Class xForm
             ' The loop does not stop at the first match, so when attributes repeat the last
             ' DisplayName and Description win.
             For Each Attrib In AttribCollection
-                If TypeOf Attrib Is ComponentModel.DisplayNameAttribute Then
-                    Dim myAttr As ComponentModel.DisplayNameAttribute = DirectCast(Attrib, ComponentModel.DisplayNameAttribute)
+                If TypeOf Attrib Is System.ComponentModel.DisplayNameAttribute Then
+                    Dim myAttr As System.ComponentModel.DisplayNameAttribute = DirectCast(Attrib, System.ComponentModel.DisplayNameAttribute)
                     DisplayName = myAttr.DisplayName
                 End If
             Next
         End If
 
         For Each Attrib In AttribCollection
-            If TypeOf Attrib Is ComponentModel.DescriptionAttribute Then
-                Dim myAttr As ComponentModel.DescriptionAttribute = DirectCast(Attrib, ComponentModel.DescriptionAttribute)
+            If TypeOf Attrib Is System.ComponentModel.DescriptionAttribute Then
+                Dim myAttr As System.ComponentModel.DescriptionAttribute = DirectCast(Attrib, System.ComponentModel.DescriptionAttribute)
                 Comment = myAttr.Description
             End If
         Next

@@ -12,14 +12,14 @@ Public MustInherit Class cUndo
 
     ''' <summary>
     ''' This is an equality test only. It returns 0 for the same receiver instance and index and 1
-    ''' otherwise, never a negative value, so it cannot order entries. Unhooked entries (no
-    ''' receiver, index -1) all compare equal.
+    ''' otherwise, never a negative value, so it cannot order entries. An unhooked entry (no
+    ''' receiver, index -1) equals only itself.
     ''' </summary>
     Public Function CompareTo(ByVal obj As Object) As Integer Implements IComparable.CompareTo
         Dim o As cUndo
         o = TryCast(obj, cUndo)
         If Not (o Is Nothing) Then
-            If ReferenceEquals(m_Receiver, o.m_Receiver) And m_Index = o.m_Index Then
+            If ReferenceEquals(m_Receiver, o.m_Receiver) And m_Index = o.m_Index And (m_Receiver IsNot Nothing Or ReferenceEquals(Me, o)) Then
                 Return 0
             End If
         End If

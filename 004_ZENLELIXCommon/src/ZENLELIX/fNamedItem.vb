@@ -148,7 +148,7 @@ Friend Class fNamedItem
             '
             Select Case m_NamedItemType
                 Case NamedItemFormType.DisplayUnitsSets
-                    xApplication.ObjectModel.SaveCurrentDisplayUnitSet(prompt, 0)
+                    xApplication.ObjectModel.SaveCurrentDisplayUnitSet(prompt, -1)
                     ' The list is Sorted, so Add returns the sorted position (not the end), and
                     ' that position is what gets selected.
                     item_index = lstNamedItems.Items.Add(prompt)
