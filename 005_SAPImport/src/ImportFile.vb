@@ -125,6 +125,7 @@ Public Class ImportFile
             End If
         End If
 
+        pUnits = SapModel.GetPresentUnits()
 		' A new blank model replaces the current one when it has no points or the user answered
 		' No. A model with exactly one point skips the prompt, so it is replaced unless Append is
 		' already True, which can carry over from an earlier call on this instance.
@@ -237,6 +238,7 @@ Public Class ImportFile
         '--------------------------------------------------------------------------------
         ' Create the log window here (after the model unit system is established)
         '--------------------------------------------------------------------------------
+        pUnits = SapModel.GetPresentUnits()
         log = New ImportLog
         log.Initialize(m_fileType)
 

@@ -182,6 +182,7 @@ Module ImportLandXML
                     alignmentName = ""
                     abortAlignmentImport = False
                     success = False
+                    elevationBase = 0.0
 
                     'get base northing and easting
                     Select Case currentAlignment.CoordGeom.Parts(0).PartType
@@ -1111,12 +1112,14 @@ Module ImportLandXML
         End With
 
         Dim g1, g2 As Double
+        ' PVI station in model units, shifted as the stations around it
+        Dim station As Double = northing(pointNumber) + 0.5 * part.LengthIn * linearFactor
 
         'grades before and after the PVI
         g1 = ((easting(pointNumber) - easting(pointNumber - 1)) / _
-             (part.Station * linearFactor - northing(pointNumber - 1)))
+             (station - northing(pointNumber - 1)))
         g2 = ((easting(pointNumber + 2) - easting(pointNumber)) / _
-             (northing(pointNumber + 2) - part.Station * linearFactor))
+             (northing(pointNumber + 2) - station))
 
         result(0).Station = part.Station - 0.5 * part.LengthIn
         result(1).Station = part.Station + 0.5 * part.LengthOut

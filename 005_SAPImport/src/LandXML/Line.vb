@@ -1,4 +1,4 @@
-Imports SAPImport.Helper
+Imports SAPImport.LandXML.Helper
 
 Namespace LandXML
     Public Class Line

@@ -24,12 +24,12 @@ Namespace LandXML
             End Set
         End Property
 
-        Private m_State As Helper.StateType
-        Public Property State() As Helper.StateType
+        Private m_State As StateType
+        Public Property State() As StateType
             Get
                 Return m_State
             End Get
-            Set(ByVal value As Helper.StateType)
+            Set(ByVal value As StateType)
                 m_State = value
             End Set
         End Property
@@ -64,22 +64,22 @@ Namespace LandXML
             End Set
         End Property
 
-        Private m_PointGeometry As Helper.PointGeometryType
-        Public Property PointGeometry() As Helper.PointGeometryType
+        Private m_PointGeometry As PointGeometryType
+        Public Property PointGeometry() As PointGeometryType
             Get
                 Return m_PointGeometry
             End Get
-            Set(ByVal value As Helper.PointGeometryType)
+            Set(ByVal value As PointGeometryType)
                 m_PointGeometry = value
             End Set
         End Property
 
-        Private m_DTMAttribute As Helper.DTMAttributeType
-        Public Property DTMAttribute() As Helper.DTMAttributeType
+        Private m_DTMAttribute As DTMAttributeType
+        Public Property DTMAttribute() As DTMAttributeType
             Get
                 Return m_DTMAttribute
             End Get
-            Set(ByVal value As Helper.DTMAttributeType)
+            Set(ByVal value As DTMAttributeType)
                 m_DTMAttribute = value
             End Set
         End Property
@@ -94,12 +94,12 @@ Namespace LandXML
             End Set
         End Property
 
-        Private m_Role As Helper.SurveyRoleType
-        Public Property Role() As Helper.SurveyRoleType
+        Private m_Role As SurveyRoleType
+        Public Property Role() As SurveyRoleType
             Get
                 Return m_Role
             End Get
-            Set(ByVal value As Helper.SurveyRoleType)
+            Set(ByVal value As SurveyRoleType)
                 m_Role = value
             End Set
         End Property
@@ -257,6 +257,8 @@ Namespace LandXML
             Me.ElevationStdError = reader.GetAttribute("elevationStdError", "")
 
             Dim coord As String = reader.ReadElementContentAsString
+            ' A point given only by pntRef has no text; ImportLandXML looks it up by name.
+            If Trim(coord) = "" Then Return
             ' Values must be separated by single spaces. Repeated, leading or trailing spaces give
             ' empty entries, and those fail conversion.
             Dim temp() As String = coord.Split(" ")

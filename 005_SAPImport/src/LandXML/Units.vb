@@ -133,7 +133,7 @@ Namespace LandXML
         ''' Radians stands whenever angularUnit is missing or holds text not matched below. The same
         ''' holds for the three defaults that follow.
         ''' </summary>
-        Private m_AngularUnit As AngularUnit = LandXML.AngularUnit.Radians
+        Private m_AngularUnit As AngularUnit = AngularUnit.Radians
 
         Public Property AngularUnit() As AngularUnit
             Get
@@ -144,7 +144,7 @@ Namespace LandXML
             End Set
         End Property
 
-        Private m_DirectionUnit As AngularUnit = LandXML.AngularUnit.Radians
+        Private m_DirectionUnit As AngularUnit = AngularUnit.Radians
 
         Public Property DirectionUnit() As AngularUnit
             Get
@@ -189,11 +189,11 @@ Namespace LandXML
                     If reader.Name = "Metric" Or reader.Name = "Imperial" Then
                         'read units in 
                         If reader.Name = "Metric" Then
-                            Me.UnitSystem = LandXML.UnitSystem.Metric
+                            Me.UnitSystem = UnitSystem.Metric
                         ElseIf reader.Name = "Imperial" Then
-                            Me.UnitSystem = LandXML.UnitSystem.Imperial
+                            Me.UnitSystem = UnitSystem.Imperial
                         Else
-                            Me.UnitSystem = LandXML.UnitSystem.Unknown
+                            Me.UnitSystem = UnitSystem.Unknown
                         End If
 
                         'areaUnit
@@ -212,23 +212,23 @@ Namespace LandXML
                             ' attribute or an unlisted value leaves the property as it was, so an
                             ' unknown unit silently keeps its default.
                             Case "hectare"
-                                Me.AreaUnit = LandXML.AreaUnit.Hectare
+                                Me.AreaUnit = AreaUnit.Hectare
                             Case "squareMeter"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareMeter
+                                Me.AreaUnit = AreaUnit.SquareMeter
                             Case "squareMillimeter"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareMillimeter
+                                Me.AreaUnit = AreaUnit.SquareMillimeter
                             Case "squareCentimeter"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareCentimeter
+                                Me.AreaUnit = AreaUnit.SquareCentimeter
                             Case "acre"
-                                Me.AreaUnit = LandXML.AreaUnit.Acre
+                                Me.AreaUnit = AreaUnit.Acre
                             Case "squareFoot"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareFoot
+                                Me.AreaUnit = AreaUnit.SquareFoot
                             Case "squareInch"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareInch
+                                Me.AreaUnit = AreaUnit.SquareInch
                             ' Only the plural "squareMiles" is matched; the singular form listed
                             ' above leaves AreaUnit unchanged.
                             Case "squareMiles"
-                                Me.AreaUnit = LandXML.AreaUnit.SquareMile
+                                Me.AreaUnit = AreaUnit.SquareMile
 
                         End Select
 
@@ -262,35 +262,35 @@ Namespace LandXML
                         'volumeUnit
                         Select Case reader.GetAttribute("volumeUnit", "")
                             Case "cubicMeter"
-                                Me.VolumeUnit = LandXML.VolumeUnit.CubicMeter
+                                Me.VolumeUnit = VolumeUnit.CubicMeter
                             Case "liter"
-                                Me.VolumeUnit = LandXML.VolumeUnit.Liter
+                                Me.VolumeUnit = VolumeUnit.Liter
                             Case "hectareMeter"
-                                Me.VolumeUnit = LandXML.VolumeUnit.HectareMeter
+                                Me.VolumeUnit = VolumeUnit.HectareMeter
                             ' Volume keys must read exactly "US_gallon", "IMP_gallon", "cubicFeet"
                             ' and "acreFeet"; other spellings are ignored.
                             Case "US_gallon"
-                                Me.VolumeUnit = LandXML.VolumeUnit.USGallon
+                                Me.VolumeUnit = VolumeUnit.USGallon
                             Case "IMP_gallon"
-                                Me.VolumeUnit = LandXML.VolumeUnit.ImperialGallon
+                                Me.VolumeUnit = VolumeUnit.ImperialGallon
                             Case "cubicInch"
-                                Me.VolumeUnit = LandXML.VolumeUnit.CubicInch
+                                Me.VolumeUnit = VolumeUnit.CubicInch
                             Case "cubicFeet"
-                                Me.VolumeUnit = LandXML.VolumeUnit.CubicFoot
+                                Me.VolumeUnit = VolumeUnit.CubicFoot
                             Case "cubicYard"
-                                Me.VolumeUnit = LandXML.VolumeUnit.CubicYard
+                                Me.VolumeUnit = VolumeUnit.CubicYard
                             Case "acreFeet"
-                                Me.VolumeUnit = LandXML.VolumeUnit.AcreFoot
+                                Me.VolumeUnit = VolumeUnit.AcreFoot
                         End Select
 
                         'temperatureUnit
                         Select Case reader.GetAttribute("temperatureUnit", "")
                             Case "celsius"
-                                Me.TemperatureUnit = LandXML.TemperatureUnit.Celsius
+                                Me.TemperatureUnit = TemperatureUnit.Celsius
                             Case "kelvin"
-                                Me.TemperatureUnit = LandXML.TemperatureUnit.Kelvin
+                                Me.TemperatureUnit = TemperatureUnit.Kelvin
                             Case "fahrenheit"
-                                Me.TemperatureUnit = LandXML.TemperatureUnit.Fahrenheit
+                                Me.TemperatureUnit = TemperatureUnit.Fahrenheit
                         End Select
 
                         'pressureUnit
@@ -299,17 +299,17 @@ Namespace LandXML
                             ' spellings each map to their own enum member, so code comparing
                             ' PressureUnit has to handle both members of each pair.
                             Case "HPA"
-                                Me.PressureUnit = LandXML.PressureUnit.HPA
+                                Me.PressureUnit = PressureUnit.HPA
                             Case "milliBars"
-                                Me.PressureUnit = LandXML.PressureUnit.MilliBars
+                                Me.PressureUnit = PressureUnit.MilliBars
                             Case "mmHG"
-                                Me.PressureUnit = LandXML.PressureUnit.MmHG
+                                Me.PressureUnit = PressureUnit.MmHG
                             Case "millimeterHG"
-                                Me.PressureUnit = LandXML.PressureUnit.MillimeterHG
+                                Me.PressureUnit = PressureUnit.MillimeterHG
                             Case "inchHG"
-                                Me.PressureUnit = LandXML.PressureUnit.InchHG
+                                Me.PressureUnit = PressureUnit.InchHG
                             Case "inHG"
-                                Me.PressureUnit = LandXML.PressureUnit.InHG
+                                Me.PressureUnit = PressureUnit.InHG
 
                         End Select
 
@@ -376,13 +376,13 @@ Namespace LandXML
                         '               milesPerHour(mile / hr) – miles per hour
                         Select Case reader.GetAttribute("velocityUnit", "")
                             Case "metersPerSecond"
-                                Me.VelocityUnit = LandXML.VelocityUnit.MetersPerSecond
+                                Me.VelocityUnit = VelocityUnit.MetersPerSecond
                             Case "kilometersPerHour"
-                                Me.VelocityUnit = LandXML.VelocityUnit.KilometersPerHour
+                                Me.VelocityUnit = VelocityUnit.KilometersPerHour
                             Case "feetPerSecond"
-                                Me.VelocityUnit = LandXML.VelocityUnit.FeetPerSecond
+                                Me.VelocityUnit = VelocityUnit.FeetPerSecond
                             Case "milesPerHour"
-                                Me.VelocityUnit = LandXML.VelocityUnit.MilesPerHour
+                                Me.VelocityUnit = VelocityUnit.MilesPerHour
                         End Select
 
                         'flowUnit
@@ -398,39 +398,39 @@ Namespace LandXML
                         'cubicFeetSecond(ft ^ 3 / sec) – cubic feet per second
                         Select Case reader.GetAttribute("flowUnit", "")
                             Case "cubicMeterSecond"
-                                Me.FlowUnit = LandXML.FlowUnit.CubicMeterSecond
+                                Me.FlowUnit = FlowUnit.CubicMeterSecond
                             Case "literPerSecond"
-                                Me.FlowUnit = LandXML.FlowUnit.LiterPerSecond
+                                Me.FlowUnit = FlowUnit.LiterPerSecond
                             Case "literPerMinute"
-                                Me.FlowUnit = LandXML.FlowUnit.LiterPerMinute
+                                Me.FlowUnit = FlowUnit.LiterPerMinute
                             Case "US_gallonPerDay"
-                                Me.FlowUnit = LandXML.FlowUnit.USGallonPerDay
+                                Me.FlowUnit = FlowUnit.USGallonPerDay
                             Case "IMP_gallonPerDay"
-                                Me.FlowUnit = LandXML.FlowUnit.ImperialGallonPerDay
+                                Me.FlowUnit = FlowUnit.ImperialGallonPerDay
                             Case "cubicFeetDay"
-                                Me.FlowUnit = LandXML.FlowUnit.CubicFeetPerDay
+                                Me.FlowUnit = FlowUnit.CubicFeetPerDay
                             Case "US_gallonPerMinute"
-                                Me.FlowUnit = LandXML.FlowUnit.USGallonPerMinute
+                                Me.FlowUnit = FlowUnit.USGallonPerMinute
                             Case "IMP_gallonPerMinute"
-                                Me.FlowUnit = LandXML.FlowUnit.ImperialGallonPerMinute
+                                Me.FlowUnit = FlowUnit.ImperialGallonPerMinute
                             Case "acreFeetDay"
-                                Me.FlowUnit = LandXML.FlowUnit.AcreFeetPerDay
+                                Me.FlowUnit = FlowUnit.AcreFeetPerDay
                             Case "cubicFeetSecond"
-                                Me.FlowUnit = LandXML.FlowUnit.CubicFeetPerSecond
+                                Me.FlowUnit = FlowUnit.CubicFeetPerSecond
                         End Select
 
                         'angularUnit
                         Select Case reader.GetAttribute("angularUnit", "")
                             Case "radians"
-                                Me.AngularUnit = LandXML.AngularUnit.Radians
+                                Me.AngularUnit = AngularUnit.Radians
                             Case "grads"
-                                Me.AngularUnit = LandXML.AngularUnit.Grads
+                                Me.AngularUnit = AngularUnit.Grads
                             ' Angular keys contain a space, as in "decimal degrees" and "decimal
                             ' dd.mm.ss"; a key without it does not match, and Radians stays.
                             Case "decimal degrees"
-                                Me.AngularUnit = LandXML.AngularUnit.DecimalDegrees
+                                Me.AngularUnit = AngularUnit.DecimalDegrees
                             Case "decimal dd.mm.ss"
-                                Me.AngularUnit = LandXML.AngularUnit.DecimalDegreesMinutesSeconds
+                                Me.AngularUnit = AngularUnit.DecimalDegreesMinutesSeconds
                         End Select
 
                         'directionUnit
@@ -439,13 +439,13 @@ Namespace LandXML
                             ' file that sets only angularUnit still leaves DirectionUnit at
                             ' Radians.
                             Case "radians"
-                                Me.DirectionUnit = LandXML.AngularUnit.Radians
+                                Me.DirectionUnit = AngularUnit.Radians
                             Case "grads"
-                                Me.DirectionUnit = LandXML.AngularUnit.Grads
+                                Me.DirectionUnit = AngularUnit.Grads
                             Case "decimal degrees"
-                                Me.DirectionUnit = LandXML.AngularUnit.DecimalDegrees
+                                Me.DirectionUnit = AngularUnit.DecimalDegrees
                             Case "decimal dd.mm.ss"
-                                Me.DirectionUnit = LandXML.AngularUnit.DecimalDegreesMinutesSeconds
+                                Me.DirectionUnit = AngularUnit.DecimalDegreesMinutesSeconds
                         End Select
 
 

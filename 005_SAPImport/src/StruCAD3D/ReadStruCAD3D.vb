@@ -1,3 +1,33 @@
+' Column layout of the cards read by the readers below (zero-based start(width), [single column]):
+'   DLCASE  load case ids 7(4), 12(4), 17(4) ... every 5 columns to the end of the line.
+'   JOINT   id 6(4); X Y Z 11(7) 18(7) 25(7) in JointCoordinate units; small X Y Z 32(7) 39(7) 46(7)
+'           in JointTranslation units, added; restraints 54..59, one digit each, 1 = fixed (x y z rx ry rz);
+'           exclude [61]. With PERSET or ELASTC in 54(6):
+'     PERSET  six settlements 11(7) ... 46(7) (x y z rx ry rz) in JointTranslation and Rotation units; load case 61(4).
+'     ELASTC  six spring stiffnesses 11(7) ... 46(7) in SpringForce per SpringTranslation (per radian for
+'             rotations, times SpringTranslation); local x joint 61(4), local z joint 65(4).
+'   SECT    id 5(7), type 15(3) (WF TUB BOX ... REC), area 18(6), torsion 24(8), Iy 32(8), Iz 40(8), in
+'           MemberProperty units; dimensions 48(6) 54(6) 60(6) 66(6) 72(6) 78(6): TUB OD, wall;
+'           WF depth, flange width, flange thickness, web thickness; REC/PRI depth, width.
+'   MEMBER  offset option [6], joint I 7(4), joint J 11(4), group 16(3), report 20(2), releases I 22..27 and
+'           J 28..33 (1 = released: axial, shear y, shear z, torsion, moment y, moment z), chord angle 35(6)
+'           in Rotation units, local z joint 41(4), submerged [45], joint thickness 46(4), Ky 50(4), Kz 54(4),
+'           flange brace spacing 58(5), density 63(6) (blank -1), segments 69(2), Ly 71(6), Lz 77(6),
+'           axial limit [83], compression 84(6), tension 90(6), exclude [96].
+'   MEMBER  OFFSETS in 7(7), for the member card before it: I x y z 21(7) 28(7) 35(7), J x y z 42(7) 49(7)
+'           56(7) in MemberOffset units (global axes; member axes when the member's offset option is 1).
+'   PLATE   id 6(4), joints 11(4) 15(4) 19(4) 23(4) (blank fourth joint: triangle), group 27(3), report 31(2),
+'           offset option [33], thickness 34(6), E 40(6), Poisson 46(6), Fy 52(6) (blank or 0: from the
+'           PGRUP), density 72(8) (blank -1).
+'   WGHT    joint I 7(4), joint J 11(4); kind in 65(4); eliminate 44(3) 47(3) 50(3); comment 72(8); the
+'           weight case is the last WGHTCN. UNIF: start distance 16(7), start weight 23(7), length 30(7), end
+'           weight 37(7) (weights act downwards). CONC: distance 16(7), weight 23(7). JOIN: joint 7(4),
+'           Fx Fy Fz Mx My Mz 11(7) ... 46(7) as on LOAD JOIN.
+'   LOAD    JOIN: joint 7(4), Fx Fy Fz Mx My Mz 11(7) 18(7) 25(7) 32(7) 39(7) 46(7), coordinate system
+'           60(4), kind JOIN in 65(4), comment 72(8); the load case is the last LOADCN.
+'   LDCOMB  combination id 7(4); up to six pairs of load case or combination id 11(4) + 10*i and percent
+'           15(6) + 10*i (100 = factor 1); type 72(4) (blank or ADD, ENV, ABS, SRSS); phase angle 76(6).
+'           A card with the id of the card before it adds to that combination.
 Imports System.IO
 Imports System.Text
 Imports SAP2000v16
@@ -48,13 +78,14 @@ Friend Module ReadStruCAD3D
                     End If
                     ' A line beginning with a space starts a title. ReadTitle reads ahead with the
                     ' same reader and counter. It returns with inputLine holding the first line
-                    ' that does not begin with a space, and the loop test below then sees that
+                    ' that does not begin with a space, and the dispatch below then reads that
                     ' line.
                     If inputLine.StartsWith(" ") Then
                         'TITLE card
                         log.SetStatusText("Reading TITLE card")
                         ReadTitle(sr, fileName)
-                    ElseIf inputLine.StartsWith("LDOPT") Then
+                    End If
+                    If inputLine.StartsWith("LDOPT") Then
                         'LDOPT card
                         log.SetStatusText("Reading LDOPT card")
                         ReadLdopt()
@@ -236,7 +267,7 @@ Friend Module ReadStruCAD3D
                 inputLine = sr.ReadLine
                 ' The first line that does not start with a space ends the title and stays in
                 ' inputLine.
-                If GetString(inputLine, 0, 1) <> " " Then
+                If Left(inputLine, 1) <> " " Then
                     'Title over
                     Exit Do
                 ElseIf inputLine.StartsWith("*") Then
@@ -246,6 +277,7 @@ Friend Module ReadStruCAD3D
                     Title.Append(inputLine)
                 End If
             Loop
+            model.Title = Title.ToString()
         Catch ex As Exception
             log.AppendLog("ERROR: reading TITLE card on line " & lineCounter, LogMessageType.ErrorMsg)
         End Try
@@ -530,7 +562,7 @@ Friend Module ReadStruCAD3D
         Try
             Dim temp As New Loadcn()
             With temp
-                .LoadCaseId = GetString(inputLine, 7, 3)
+                .LoadCase = GetString(inputLine, 7, 3)
             End With
             ' Stored at the current count before it advances. Cards that attach to "the last load
             ' case" rely on NumberOfLoadcns - 1 pointing at this entry.
@@ -686,6 +718,287 @@ Friend Module ReadStruCAD3D
             model.Loadcns(model.NumberOfLoadcns - 1).Accelerations = temp
         Catch ex As Exception
             log.AppendLog("ERROR: reading ACCEL card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+
+    Private Sub ReadDlcase()
+        Try
+            ' Dead load case ids, 4 wide every 5 columns from column 7. Later cards add to the list.
+            Dim i As Integer
+            For i = 7 To inputLine.Length - 1 Step 5
+                If GetString(inputLine, i, 4) <> "" Then
+                    model(model.NumberOfDlcases) = GetString(inputLine, i, 4)
+                    model.NumberOfDlcases += 1
+                End If
+            Next
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading DLCASE card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadJoint()
+        Try
+            Dim temp As New Joint()
+            Dim i As Integer
+            With temp
+                .JointId = GetString(inputLine, 6, 4)
+                For i = 0 To 2
+                    .LargeCoordinates(i) = GetDouble(inputLine, 11 + 7 * i, 7)
+                    .SmallCoordinates(i) = GetDouble(inputLine, 32 + 7 * i, 7)
+                Next
+                For i = 0 To 5
+                    .Restraints(i) = GetInteger(inputLine, 54 + i, 1)
+                Next
+                .Exclude = GetChar(inputLine, 61)
+            End With
+            model.Joints(model.NumberOfJoints) = temp
+            model.NumberOfJoints += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading JOINT card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadPerset()
+        Try
+            Dim temp As New Perset()
+            Dim i As Integer
+            With temp
+                .JointId = GetString(inputLine, 6, 4)
+                For i = 0 To 5
+                    temp(i) = GetDouble(inputLine, 11 + 7 * i, 7)
+                Next
+                .LoadCaseId = GetString(inputLine, 61, 4)
+            End With
+            model.Persets(model.NumberOfPersets) = temp
+            model.NumberOfPersets += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading JOINT PERSET card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadElastc()
+        Try
+            Dim temp As New Elastc()
+            Dim i As Integer
+            With temp
+                .JointId = GetString(inputLine, 6, 4)
+                For i = 0 To 5
+                    .SpringStiffness(i) = GetDouble(inputLine, 11 + 7 * i, 7)
+                Next
+                .LocalXJoint = GetString(inputLine, 61, 4)
+                .LocalZJoint = GetString(inputLine, 65, 4)
+            End With
+            model.Elastcs(model.NumberOfElastcs) = temp
+            model.NumberOfElastcs += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading JOINT ELASTC card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadSect()
+        Try
+            Dim temp As New Sect()
+            Dim i As Integer
+            With temp
+                .SectionId = GetString(inputLine, 5, 7)
+                .SectionType = GetSectionType(GetString(inputLine, 15, 3))
+                .Area = GetDouble(inputLine, 18, 6)
+                .TorsionalConstant = GetDouble(inputLine, 24, 8)
+                .InertiaY = GetDouble(inputLine, 32, 8)
+                .InertiaZ = GetDouble(inputLine, 40, 8)
+                For i = 0 To 5
+                    temp(i) = GetDouble(inputLine, 48 + 6 * i, 6)
+                Next
+            End With
+            model.Sects(model.NumberOfSects) = temp
+            model.NumberOfSects += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading SECT card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadMember()
+        Try
+            Dim temp As New Member()
+            Dim i As Integer
+            With temp
+                .OffsetOption = GetInteger(inputLine, 6, 1)
+                .JointI = GetString(inputLine, 7, 4)
+                .JointJ = GetString(inputLine, 11, 4)
+                .GroupId = GetString(inputLine, 16, 3)
+                .ReportSkip = GetString(inputLine, 20, 2)
+                For i = 0 To 5
+                    .ReleasesI(i) = GetInteger(inputLine, 22 + i, 1)
+                    .ReleasesJ(i) = GetInteger(inputLine, 28 + i, 1)
+                Next
+                .ChordAngle = GetDouble(inputLine, 35, 6)
+                .LocalZJoint = GetString(inputLine, 41, 4)
+                .SubmergedOption = GetChar(inputLine, 45)
+                .AverageJointThickness = GetDouble(inputLine, 46, 4)
+                .KyFactor = GetDouble(inputLine, 50, 4)
+                .KzFactor = GetDouble(inputLine, 54, 4)
+                .CompFlangeBraceSpacing = GetDouble(inputLine, 58, 5)
+                .SteelDensity = GetDoubleZero(inputLine, 63, 6)
+                .NumberSegments = GetInteger(inputLine, 69, 2)
+                .LyLength = GetDouble(inputLine, 71, 6)
+                .LzLength = GetDouble(inputLine, 77, 6)
+                .AxialLimitOption = GetChar(inputLine, 83)
+                .AxialCompCapacity = GetString(inputLine, 84, 6)
+                .AxialTensCapacity = GetString(inputLine, 90, 6)
+                .Exclude = GetChar(inputLine, 96)
+            End With
+            model.Members(model.NumberOfMembers) = temp
+            model.NumberOfMembers += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading MEMBER card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadMemberOffsets()
+        Try
+            Dim temp As New MemberOffsets()
+            Dim i As Integer
+            With temp
+                ' The offsets belong to the member card read last.
+                .MemberIndex = model.NumberOfMembers - 1
+                For i = 0 To 2
+                    .OffsetsI(i) = GetDouble(inputLine, 21 + 7 * i, 7)
+                    .OffsetsJ(i) = GetDouble(inputLine, 42 + 7 * i, 7)
+                Next
+            End With
+            model.MemberOffsets(model.NumberOfMemberOffsets) = temp
+            model.NumberOfMemberOffsets += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading MEMBER OFFSETS card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadPlate()
+        Try
+            Dim temp As New Plate()
+            Dim i As Integer
+            With temp
+                .Name = GetString(inputLine, 6, 4)
+                For i = 0 To 3
+                    temp(i) = GetString(inputLine, 11 + 4 * i, 4)
+                Next
+                .PlateGroupId = GetString(inputLine, 27, 3)
+                .ReportSkip = GetString(inputLine, 31, 2)
+                .OffsetOption = GetInteger(inputLine, 33, 1)
+                .PlateThickness = GetDouble(inputLine, 34, 6)
+                .ElasticModulus = GetDouble(inputLine, 40, 6)
+                .PoissonsRatio = GetDouble(inputLine, 46, 6)
+                .MinYieldStress = GetDouble(inputLine, 52, 6)
+                .SteelDensity = GetDoubleZero(inputLine, 72, 8)
+            End With
+            model.Plates(model.NumberOfPlates) = temp
+            model.NumberOfPlates += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading PLATE card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadWghtUnif()
+        Try
+            Dim temp As New WghtUnif()
+            Dim i As Integer
+            With temp
+                .JointI = GetString(inputLine, 7, 4)
+                .JointJ = GetString(inputLine, 11, 4)
+                .StartDistance = GetDouble(inputLine, 16, 7)
+                .StartWeight = GetDouble(inputLine, 23, 7)
+                .WeightLength = GetDouble(inputLine, 30, 7)
+                .EndWeight = GetDouble(inputLine, 37, 7)
+                For i = 0 To 2
+                    temp(i) = GetInteger(inputLine, 44 + 3 * i, 3)
+                Next
+                .Comment = GetString(inputLine, 72, 8)
+                ' Weights belong to the weight case read last, as loads belong to the last LOADCN.
+                .Condition = model.Wghtcns(model.NumberOfWghtcns - 1)
+            End With
+            model.WghtUnifs(model.NumberOfWghtUnifs) = temp
+            model.NumberOfWghtUnifs += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading WGHT UNIF card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadWghtConc()
+        Try
+            Dim temp As New WghtConc()
+            Dim i As Integer
+            With temp
+                .JointI = GetString(inputLine, 7, 4)
+                .JointJ = GetString(inputLine, 11, 4)
+                .Distance = GetDouble(inputLine, 16, 7)
+                .Weight = GetDouble(inputLine, 23, 7)
+                For i = 0 To 2
+                    temp(i) = GetInteger(inputLine, 44 + 3 * i, 3)
+                Next
+                .Comment = GetString(inputLine, 72, 8)
+                .Condition = model.Wghtcns(model.NumberOfWghtcns - 1)
+            End With
+            model.WghtConcs(model.NumberOfWghtConcs) = temp
+            model.NumberOfWghtConcs += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading WGHT CONC card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadWghtJoin()
+        Try
+            Dim temp As New WghtJoin()
+            Dim i As Integer
+            With temp
+                .JointId = GetString(inputLine, 7, 4)
+                For i = 0 To 5
+                    temp(i) = GetDouble(inputLine, 11 + 7 * i, 7)
+                Next
+                .Comment = GetString(inputLine, 72, 8)
+                .Condition = model.Wghtcns(model.NumberOfWghtcns - 1)
+            End With
+            model.WghtJoins(model.NumberOfWghtJoins) = temp
+            model.NumberOfWghtJoins += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading WGHT JOIN card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadLoadJoin()
+        Try
+            Dim temp As New LoadJoin()
+            Dim i As Integer
+            With temp
+                .Pattern = model.NumberOfLoadcns - 1
+                .JointId = GetString(inputLine, 7, 4)
+                For i = 0 To 5
+                    .Loads(i) = GetDouble(inputLine, 11 + 7 * i, 7)
+                Next
+                .CoordinateSystem = GetString(inputLine, 60, 4)
+                .Comment = GetString(inputLine, 72, 8)
+            End With
+            model.LoadJoins(model.NumberOfLoadJoins) = temp
+            model.NumberOfLoadJoins += 1
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading LOAD JOIN card on line " & lineCounter, LogMessageType.ErrorMsg)
+        End Try
+    End Sub
+    Private Sub ReadLdcomb()
+        Try
+            Dim temp As Ldcomb
+            Dim i, n As Integer
+            ' A card with the same id as the one before continues that combination.
+            If model.NumberOfLdcombs > 0 AndAlso model.Ldcombs(model.NumberOfLdcombs - 1).ComboId = GetString(inputLine, 7, 4) Then
+                temp = model.Ldcombs(model.NumberOfLdcombs - 1)
+            Else
+                temp = New Ldcomb()
+                temp.ComboId = GetString(inputLine, 7, 4)
+                temp.ComboType = GetString(inputLine, 72, 4)
+                temp.PhaseAngle = GetDouble(inputLine, 76, 6)
+                model.Ldcombs(model.NumberOfLdcombs) = temp
+                model.NumberOfLdcombs += 1
+            End If
+            With temp
+                For i = 0 To 5
+                    If GetString(inputLine, 11 + 10 * i, 4) <> "" Then
+                        n = .NumberOfLoadcases
+                        .LoadcaseIds(n) = GetString(inputLine, 11 + 10 * i, 4)
+                        .LoadcasePercent(n) = GetDouble(inputLine, 15 + 10 * i, 6)
+                        .NumberOfLoadcases = n + 1
+                    End If
+                Next
+            End With
+        Catch ex As Exception
+            log.AppendLog("ERROR: reading LDCOMB card on line " & lineCounter, LogMessageType.ErrorMsg)
         End Try
     End Sub
 
