@@ -58,9 +58,6 @@ Module GraphExample
         MyForm.Controls.AddRange(New Control() {MyPicture, lblSpan, txtSpan, lblUnits, cmdGrid})
 
         Dim MyGraph As New cGraph(MyForm, MyPicture, "Graph", True, "Two curves", "x", "y")
-        MyGraph.Title.Visible = True
-        MyGraph.XAxis.Label.Visible = True
-        MyGraph.YAxis.Label.Visible = True
         Dim n As Integer
         Dim x(40), ySin(40), yCos(40) As Double
         For i As Integer = 0 To 40

@@ -450,7 +450,7 @@ Partial Public Class cGraph
 			' Draw Graph Borders
 			DrawBorder(g, m_Border, m_SavedFullRectangle)
 			' The borders use the saved full, plot and legend rectangles, not the locals above.
-			' This method never assigns those three saved fields.
+			' FillDrawingRectangles saved them above.
 			DrawBorder(g, m_PlotBorder, m_SavedPlotRectangle)
 			DrawBorder(g, m_LegendBorder, m_SavedLegendRectangle)
 
