@@ -11,8 +11,8 @@
 ' 3. A joint's displacement U = F / (K + spring) on free DOFs; on restrained DOFs U is the
 '    weighted ground displacement and the reaction is -F + K*U; a spring's reaction is -spring*U.
 ' 4. Frame, cable and tendon forces at x (stations 0, L/2, L): each member load (a distributed
-'    one as its resultant at its centroid) in local components as on a simply supported span (local 1 -> P, 2 -> V2 and M3, 3 -> V3 and M2,
-        '    moments about local 1 -> T), plus the axial force K*(U(J)-U(I)).axis1.
+'    one as its resultant at its centroid) in local components as on a simply supported
+'    span (local 1 -> P, 2 -> V2 and M3, 3 -> V3 and M2, moments about local 1 -> T), plus the axial force K*(U(J)-U(I)).axis1.
 '    Links: forces K times the end displacement difference in local axes, deformation that difference.
 ' 5. A generalized displacement is the sum of SF(6i+k) * U(k) of its points; a bridge super cut
 '    gives the frame forces at that fraction of the bridge's frames end to end.

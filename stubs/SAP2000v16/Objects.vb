@@ -1,5 +1,5 @@
 ' Stand-in for the analysis host's API: point, frame, cable, tendon, link, area, solid,
-        ' generalized displacement and bridge objects, with their assignments and loads.
+' generalized displacement and bridge objects, with their assignments and loads.
 
 Partial Public Class cSapModel
     Friend Function XYZ(pointName As String) As Double()
@@ -81,12 +81,6 @@ Partial Public Class cPointObj
         p.Restraint = Value.Take(6).ToArray() : Return 0
     End Function
 
-    Public Function GetRestraint(Name As String, ByRef Value() As Boolean) As Integer
-        Dim p As PointRec = D.Points.Find(Name)
-        If p Is Nothing Then Return 1
-        Value = CType(p.Restraint.Clone(), Boolean()) : Return 0
-    End Function
-
     Public Function SetSpring(Name As String, ByRef k() As Double, Optional ItemType As eItemType = 0,
             Optional IsLocalCSys As Boolean = False, Optional Replace As Boolean = False) As Integer
         Dim p As PointRec = D.Points.Find(Name)
@@ -95,12 +89,6 @@ Partial Public Class cPointObj
             p.Spring(i) = If(Replace, 0, p.Spring(i)) + k(i)
         Next
         Return 0
-    End Function
-
-    Public Function GetSpring(Name As String, ByRef k() As Double) As Integer
-        Dim p As PointRec = D.Points.Find(Name)
-        If p Is Nothing Then Return 1
-        k = CType(p.Spring.Clone(), Double()) : Return 0
     End Function
 
     Public Function SetLoadForce(Name As String, LoadPat As String, ByRef Value() As Double, Optional Replace As Boolean = False,
@@ -169,11 +157,11 @@ Partial Public MustInherit Class cLineObj(Of T As {LineRec, New})
         Point1 = r.P1 : Point2 = r.P2 : Return 0
     End Function
 
-    ''' <summary>Adds an object between two existing points; "" as UserName takes the next number.</summary>
+    ''' <summary>Adds an object between two existing points; "" or a taken UserName takes the next number.</summary>
     Public Function AddByPoint(Point1 As String, Point2 As String, ByRef Name As String,
             Optional PropName As String = "Default", Optional UserName As String = "") As Integer
         If D.Points.Find(Point1) Is Nothing OrElse D.Points.Find(Point2) Is Nothing OrElse Same(Point1, Point2) Then Return 1
-        Dim r As T = S.Add(UserName)
+        Dim r As T = S.Add(If(S.Find(UserName) Is Nothing, UserName, ""))
         If r Is Nothing Then Return 1
         r.P1 = D.Points.Find(Point1).Name : r.P2 = D.Points.Find(Point2).Name : r.Prop = PropName
         r.GUID = System.Guid.NewGuid().ToString()
@@ -409,7 +397,7 @@ Partial Public Class cAreaObj
         For i As Integer = 0 To NumberPoints - 1
             If D.Points.Find(Point(i)) Is Nothing Then Return 1
         Next
-        Dim r As AreaRec = D.Areas.Add(UserName)
+        Dim r As AreaRec = D.Areas.Add(If(D.Areas.Find(UserName) Is Nothing, UserName, ""))
         If r Is Nothing Then Return 1
         r.Points = Point.Take(NumberPoints).Select(Function(p) D.Points.Find(p).Name).ToArray() : r.Prop = PropName
         r.GUID = System.Guid.NewGuid().ToString()
@@ -420,7 +408,6 @@ Partial Public Class cAreaObj
     Public Function AddByCoord(NumberPoints As Integer, ByRef x() As Double, ByRef y() As Double, ByRef z() As Double, ByRef Name As String,
             Optional PropName As String = "Default", Optional UserName As String = "", Optional CSys As String = "Global") As Integer
         If NumberPoints < 3 OrElse x Is Nothing OrElse y Is Nothing OrElse z Is Nothing OrElse x.Length < NumberPoints OrElse y.Length < NumberPoints OrElse z.Length < NumberPoints Then Return 1
-        If UserName <> "" AndAlso D.Areas.Find(UserName) IsNot Nothing Then Return 1
         Dim pts(NumberPoints - 1) As String
         For i As Integer = 0 To NumberPoints - 1
             If M.PointObj.AddCartesian(x(i), y(i), z(i), pts(i)) <> 0 Then Return 1
@@ -438,12 +425,6 @@ Partial Public Class cAreaObj
         Dim r As AreaRec = D.Areas.Find(Name)
         If r Is Nothing Then Return 1
         PropName = r.Prop : Return 0
-    End Function
-
-    Public Function SetProperty(Name As String, PropName As String, Optional ItemType As eItemType = 0) As Integer
-        Dim r As AreaRec = D.Areas.Find(Name)
-        If r Is Nothing OrElse (PropName <> "None" AndAlso D.AreaProps.Find(PropName) Is Nothing) Then Return 1
-        r.Prop = PropName : Return 0
     End Function
 
     Public Function SetLocalAxes(Name As String, Ang As Double, Optional ItemType As eItemType = 0) As Integer

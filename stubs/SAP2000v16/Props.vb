@@ -227,19 +227,9 @@ Partial Public Class cPropFrame
         Return SetDims(Name, eFramePropType.SECTION_ANGLE, MatProp, Color, Notes, GUID, T3, T2, TF, TW)
     End Function
 
-    Public Function SetChannel(Name As String, MatProp As String, T3 As Double, T2 As Double, TF As Double, TW As Double,
-            Optional Color As Integer = -1, Optional Notes As String = "", Optional GUID As String = "") As Integer
-        Return SetDims(Name, eFramePropType.SECTION_CHANNEL, MatProp, Color, Notes, GUID, T3, T2, TF, TW)
-    End Function
-
     Public Function SetTee(Name As String, MatProp As String, T3 As Double, T2 As Double, TF As Double, TW As Double,
             Optional Color As Integer = -1, Optional Notes As String = "", Optional GUID As String = "") As Integer
         Return SetDims(Name, eFramePropType.SECTION_T, MatProp, Color, Notes, GUID, T3, T2, TF, TW)
-    End Function
-
-    Public Function SetTube(Name As String, MatProp As String, T3 As Double, T2 As Double, TF As Double, TW As Double,
-            Optional Color As Integer = -1, Optional Notes As String = "", Optional GUID As String = "") As Integer
-        Return SetDims(Name, eFramePropType.SECTION_BOX, MatProp, Color, Notes, GUID, T3, T2, TF, TW)
     End Function
 
     Public Function SetISection(Name As String, MatProp As String, T3 As Double, T2 As Double, TF As Double, TW As Double,

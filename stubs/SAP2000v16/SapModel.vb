@@ -6,8 +6,8 @@
 '   numbers are stored and returned as given, whatever the units.
 ' - FILE: File.Save writes the whole model as plain text (see ModelFile below):
 '   line 1 "SAP2000v16 stand-in model", line 2 "UNITS<TAB>present<TAB>database",
-        '   then one line per record: "<Kind><TAB>field=value<TAB>...", arrays as "n:a|b|c",
-        '   strings with \\ \t \n \r \p (for |) escaped. OpenFile reads it back.
+'   then one line per record: "<Kind><TAB>field=value<TAB>...", arrays as "n:a|b|c",
+'   strings with \\ \t \n \r \p (for |) escaped. OpenFile reads it back.
 ' - ANALYSIS: no solver; the fixed linear rule is written at the top of Analysis.vb.
 Imports System.Reflection
 

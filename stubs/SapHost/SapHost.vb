@@ -35,6 +35,7 @@ Module SapHost
         Dim model As cSapModel = New SapObject().SapModel
         If modelFile = "" Then
             model.InitializeNewModel(eUnits.kN_m_C)
+            model.File.NewBlank()
         ElseIf model.File.OpenFile(modelFile) <> 0 Then
             Console.WriteLine("Cannot open model " & args(0))
             Return 1
