@@ -1,5 +1,0 @@
-Imports SAP2000v16
-
-Partial Class ImportForm
-
-End Class
