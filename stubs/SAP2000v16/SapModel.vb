@@ -32,22 +32,16 @@ End Enum
 
 Public Enum eItemType
     Objects = 0
-    Group = 1
-    SelectedObjects = 2
 End Enum
 
 Public Enum eItemTypeElm
     ObjectElm = 0
-    Element = 1
-    GroupElm = 2
-    SelectionElm = 3
 End Enum
 
 Public Enum eLoadCaseType
     LinearStatic = 1
     NonlinearStatic = 2
     CASE_LINEAR_STATIC = 1
-    CASE_NONLINEAR_STATIC = 2
 End Enum
 
 Public Enum eLoadPatternType
