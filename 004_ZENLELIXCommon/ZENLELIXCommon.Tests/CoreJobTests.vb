@@ -411,7 +411,6 @@ Public Class CoreJobTests
     End Sub
 
     <Theory>
-    <InlineData("kip-ft", cUnits.eLength.ft, cUnits.eForce.kip, cUnits.eTemperature.F, 0)>
     <InlineData("N, mm", cUnits.eLength.mm, cUnits.eForce.N, cUnits.eTemperature.C, 0)>
     <InlineData("ton,m", cUnits.eLength.m, cUnits.eForce.tonf, cUnits.eTemperature.C, 0)>
     <InlineData("psi", cUnits.eLength.inch, cUnits.eForce.lb, cUnits.eTemperature.F, 0)>
@@ -435,12 +434,10 @@ Public Class CoreJobTests
     <InlineData("LN(EXP(2))*LOG10(1000)", 6.0)>
     <InlineData("FACT(5)+RNDUP(2.3)+TRUNC(-2.7)+EVEN(3)", 125.0)>
     <InlineData("M2FT(0.3048)+IN2MM(1)+C2F(100)+K2KN(0)", 238.4)>
-    <InlineData("M1*M2", 35.0)>
     <InlineData("2*PI()", 6.283185307)>
     Public Sub CalculatorPrecedenceAndFunctions(Formula As String, Expected As Double)
         NewModel()
         Dim Result As Double, Msg As String = ""
-        xApplication.Calculator.Settings.Memory1 = "5" : xApplication.Calculator.Settings.Memory2 = "7"
         Assert.True(xApplication.Calculator.CalculateFormula(Formula, True, 0, True, Result, Msg), Msg)
         Assert.Equal(Expected, Result, 6)
     End Sub

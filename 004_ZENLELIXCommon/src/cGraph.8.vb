@@ -497,7 +497,7 @@ Partial Public Class cGraph
   End Function
 
   ''' <summary>
-  ''' The folder the file dialogs last ended in; the bitmap dialog starts there.
+  ''' The folder the file dialogs last ended in.
   ''' </summary>
   Private Shared s_ApplicationFilesPath As String = ""
 
@@ -520,7 +520,6 @@ Partial Public Class cGraph
       .DefaultExt = "bmp"
       .Title = "Bitmap File"
       .FileName = FileName
-      If s_ApplicationFilesPath <> "" Then .InitialDirectory = s_ApplicationFilesPath
       .Filter = "Bitmap Files (*.bmp,*.dib)|*.bmp;*.dib"
       .Filter = .Filter & "|JPEG (*.jpg,*.jpeg,*.jpe,*.jfif)|*.jpg;*.jpeg;*.jpe;*.jfif"
       .Filter = .Filter & "|GIF (*.gif)|*.gif"

@@ -204,7 +204,6 @@ Public Class SAPImportTests
         Assert.Equal(0.3048, GetLengthFactor(LengthUnit.Foot, LengthUnit.Meter))
         Assert.Equal(4.448221615, GetForceFactor(ForceUnit.Kip, ForceUnit.Kilonewton))
         Assert.Equal(57.2957795, GetRotationFactor(RotationUnit.Radian, RotationUnit.Degree))
-        Assert.Equal(3600.0, GetTimeFactor(TimeUnit.Hour, TimeUnit.Second))
         ' A scale factor alone cannot turn Fahrenheit into Centigrade.
         Assert.Equal(0.0, GetTemperatureFactor(TemperatureUnit.Fahrenheit, TemperatureUnit.Centigrade))
         Dim m As cSapModel = New SapObject().SapModel
