@@ -1,11 +1,11 @@
 ' Stand-in for the analysis host program (not the host): opens a model in the SAP2000v16
-' stand-in, creates a plug-in class by its ProgId or full name with CreateObject, calls it
+' stand-in, creates a plug-in class by its ProgId or full name with the VB runtime's CreateObject
+' (the plug-in DLLs sit beside SapHost.exe, as registered servers), calls it
 ' as the host does, runs the message loop while a plug-in form is open and Finish has not
 ' been called, then saves the model and prints a short summary.
-'   mono SapHost.exe <model file | new> <ProgId> <Method> [plug-in dll ...]
+'   mono SapHost.exe <model file | new> <ProgId> <Method>
 ' Method "Main" calls Info(text) then Main(SapModel, ISapPlugin); any other method is called
 ' with the model alone (e.g. ImportEXRFile, ExportEXRFile, ImportFile, ImportAlignment).
-Imports System.Reflection
 Imports SAP2000v16
 
 Module SapHost
@@ -13,22 +13,9 @@ Module SapHost
     <STAThread>
     Function Main(ByVal args() As String) As Integer
         If args.Length < 3 Then
-            Console.WriteLine("usage: SapHost <model file | new> <ProgId> <Method> [plug-in dll ...]")
+            Console.WriteLine("usage: SapHost <model file | new> <ProgId> <Method>")
             Return 2
         End If
-        ' A plug-in's own dependencies are found beside it, as the host loads plug-ins from their folders.
-        Dim dirs As List(Of String) = args.Skip(3).Select(Function(dll) Path.GetDirectoryName(Path.GetFullPath(dll))).ToList()
-        AddHandler AppDomain.CurrentDomain.AssemblyResolve,
-            Function(s, e)
-                For Each d As String In dirs
-                    Dim f As String = Path.Combine(d, New AssemblyName(e.Name).Name & ".dll")
-                    If File.Exists(f) Then Return Assembly.LoadFrom(f)
-                Next
-                Return Nothing
-            End Function
-        For Each dll As String In args.Skip(3)
-            Assembly.LoadFrom(Path.GetFullPath(dll))
-        Next
         ' Like the host, run in the program's folder, where the section catalogs are.
         Dim modelFile As String = If(args(0).ToLowerInvariant() = "new", "", Path.GetFullPath(args(0)))
         Directory.SetCurrentDirectory(AppDomain.CurrentDomain.BaseDirectory)
