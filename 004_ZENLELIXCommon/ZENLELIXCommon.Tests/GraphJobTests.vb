@@ -113,7 +113,12 @@ Public Class GraphJobTests
             G.SnapToFunctionLinePointType = cGraph.eSnapToFunctionLinePointType.ToMouseCursor
             Mouse(G, "MouseMove", Near)
             Assert.StartsWith("Snapped to 3, -2", Lbl.Text)
+            ' On a vertex of the sine whose y the curve meets again further on, x stays the vertex's.
+            G.SnapFunction = 0
+            Mouse(G, "MouseMove", Px(G, 0.5, 10 * Math.Sin(0.5)))
+            Assert.StartsWith("Snapped to 0.5, ", Lbl.Text)
             ' Vertical line snap: y is read off the line at the mouse's x.
+            G.SnapFunction = 1
             G.SnapToFunctionLineDirection = cGraph.eSnapToFunctionLineDirection.Vertical
             G.SnapToFunctionLineType = cGraph.eSnapToFunctionLineType.LineOnly
             Mouse(G, "MouseMove", Px(G, 7.25, 0))
@@ -141,6 +146,11 @@ Public Class GraphJobTests
             G.GetMouseCoordinates(G.SavedPlotRectangle.Right, G.SavedPlotRectangle.Top, x, y, "", "")
             Assert.InRange(x, 5.9, 6.1)
             Assert.InRange(y, 4.9, 5.1)
+            ' The sine leaves the box at the bottom at x = 3.7 and comes back at 5.7: nothing of it between.
+            Dim Bmp As Bitmap = CType(Pic(G).BackgroundImage, Bitmap)
+            For Row = G.SavedPlotRectangle.Top + 2 To G.SavedPlotRectangle.Bottom - 2
+                Assert.NotEqual(G.PlotFunction(0).LineColor.ToArgb, Bmp.GetPixel(Px(G, 4.3, 0).X, Row).ToArgb)
+            Next
             Mouse(G, "MouseDoubleClick", Px(G, 4, 0), MouseButtons.Left, 2)
             G.GetMouseCoordinates(G.SavedPlotRectangle.Right, G.SavedPlotRectangle.Top, x, y, "", "")
             Assert.Equal(10.0, x, 6)
@@ -216,6 +226,8 @@ Public Class GraphJobTests
         G.Legend.HeaderVisible = False
         G.Annotation.Add(New cGraphAnnotation)
         G.Annotation(0).TextAnchorHorizontalCoordinate = 2.5
+        G.Annotation(0).Text = "Note1"
+        G.Annotation.Add(New cGraphAnnotation) : G.Annotation(1).Alive = False
         Dim XmlFile As String = IO.Path.GetTempFileName()
         Dim Writers As New List(Of Object) From {New cBinaryStream.cWriter(), New cXMLStream.cWriter(XmlFile)}
         For Each W As cStream.cWriter In Writers
@@ -234,6 +246,10 @@ Public Class GraphJobTests
             Assert.Equal(cGraphAxis.eAxisType.Log, L.YAxis.AxisType)
             Assert.False(L.Legend.HeaderVisible)
             Assert.Equal(2.5, L.Annotation(0).TextAnchorHorizontalCoordinate)
+            ' Annotations keep their texts, the deleted one stays away, the transparent back stays so.
+            Assert.Equal("Note1", L.Annotation(0).Text)
+            Assert.Equal(1, L.Annotation.Count)
+            Assert.Equal(0, L.Annotation(0).BackColor.A)
             ' The loaded children point back at their containers, as the grid's editors need.
             Assert.Same(L, L.PlotFunction.Container)
             Assert.Same(L.PlotFunction(0), L.PlotFunction(0).PlotPoints.Container)

@@ -56,33 +56,22 @@ Partial Public Class cGraph
             DrawEndPointMarker = True
 
             If m_XAxis.AxisType = cGraphAxis.eAxisType.Linear Then
-              If PlotPointIndex = 0 Then
-                ' Linear mapping. For example, StartX=0, EndX=100, X=40 and Width=200 give
-                ' PlotRect.X + 80. ScaleFactorX is applied before mapping.
-                ScreenX1 = CInt(PlotRect.X + (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).X * ActiveGraphPlotFunction.ScaleFactorX - StartX) / (EndX - StartX) * PlotRect.Width)
-              Else
-                ' ScreenX2 is taken as the previous pass left it, after any clipping, so each
-                ' point is converted to screen space once. The raw X of a point past the first
-                ' is only read as PlotPoints(PlotPointIndex + 1).
-                ScreenX1 = ScreenX2
-              End If
+              ' Linear mapping. For example, StartX=0, EndX=100, X=40 and Width=200 give
+              ' PlotRect.X + 80. ScaleFactorX is applied before mapping.
+              ScreenX1 = CInt(PlotRect.X + (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).X * ActiveGraphPlotFunction.ScaleFactorX - StartX) / (EndX - StartX) * PlotRect.Width)
               ScreenX2 = CInt(PlotRect.X + (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex + 1).X * ActiveGraphPlotFunction.ScaleFactorX - StartX) / (EndX - StartX) * PlotRect.Width)
             ElseIf m_XAxis.AxisType = cGraphAxis.eAxisType.Log Then
-              If PlotPointIndex = 0 Then
-                StartX_LogX = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).X * ActiveGraphPlotFunction.ScaleFactorX
-                ' Points at or below zero cannot sit on a log axis. They are moved to StartX,
-                ' the left edge, so the line still runs there, but no marker is drawn at the
-                ' made-up position.
-                If StartX_LogX <= 0 Then
-                  DrawStartPointMarker = False
-                  StartX_LogX = StartX
-                End If
-                ' The position is the fraction of the decade span. With StartX=1, EndX=1000,
-                ' X=10, PlotRect.X=50 and Width=300, this gives 50 + (1/3)*300 = 150.
-                ScreenX1 = CInt(PlotRect.X + (xMath.ALog10(StartX_LogX) - xMath.ALog10(StartX)) / (xMath.ALog10(EndX) - xMath.ALog10(StartX)) * PlotRect.Width)
-              Else
-                ScreenX1 = ScreenX2
+              StartX_LogX = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).X * ActiveGraphPlotFunction.ScaleFactorX
+              ' Points at or below zero cannot sit on a log axis. They are moved to StartX,
+              ' the left edge, so the line still runs there, but no marker is drawn at the
+              ' made-up position.
+              If StartX_LogX <= 0 Then
+                DrawStartPointMarker = False
+                StartX_LogX = StartX
               End If
+              ' The position is the fraction of the decade span. With StartX=1, EndX=1000,
+              ' X=10, PlotRect.X=50 and Width=300, this gives 50 + (1/3)*300 = 150.
+              ScreenX1 = CInt(PlotRect.X + (xMath.ALog10(StartX_LogX) - xMath.ALog10(StartX)) / (xMath.ALog10(EndX) - xMath.ALog10(StartX)) * PlotRect.Width)
               EndX_LogX = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex + 1).X * ActiveGraphPlotFunction.ScaleFactorX
               If EndX_LogX <= 0 Then
                 DrawEndPointMarker = False
@@ -92,24 +81,16 @@ Partial Public Class cGraph
             End If
 
             If m_YAxis.AxisType = cGraphAxis.eAxisType.Linear Then
-              If PlotPointIndex = 0 Then
-                ' Y is measured up from the plot bottom because screen Y increases downward.
-                ScreenY1 = CInt(PlotRect.Y + PlotRect.Height - (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).Y * ActiveGraphPlotFunction.ScaleFactorY - StartY) / (EndY - StartY) * PlotRect.Height)
-              Else
-                ScreenY1 = ScreenY2
-              End If
+              ' Y is measured up from the plot bottom because screen Y increases downward.
+              ScreenY1 = CInt(PlotRect.Y + PlotRect.Height - (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).Y * ActiveGraphPlotFunction.ScaleFactorY - StartY) / (EndY - StartY) * PlotRect.Height)
               ScreenY2 = CInt(PlotRect.Y + PlotRect.Height - (ActiveGraphPlotFunction.PlotPoints(PlotPointIndex + 1).Y * ActiveGraphPlotFunction.ScaleFactorY - StartY) / (EndY - StartY) * PlotRect.Height)
             ElseIf m_YAxis.AxisType = cGraphAxis.eAxisType.Log Then
-              If PlotPointIndex = 0 Then
-                StartY_LogY = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).Y * ActiveGraphPlotFunction.ScaleFactorY
-                If StartY_LogY <= 0 Then
-                  DrawStartPointMarker = False
-                  StartY_LogY = StartY
-                End If
-                ScreenY1 = CInt(PlotRect.Y + PlotRect.Height - (xMath.ALog10(StartY_LogY) - xMath.ALog10(StartY)) / (xMath.ALog10(EndY) - xMath.ALog10(StartY)) * PlotRect.Height)
-              Else
-                ScreenY1 = ScreenY2
+              StartY_LogY = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex).Y * ActiveGraphPlotFunction.ScaleFactorY
+              If StartY_LogY <= 0 Then
+                DrawStartPointMarker = False
+                StartY_LogY = StartY
               End If
+              ScreenY1 = CInt(PlotRect.Y + PlotRect.Height - (xMath.ALog10(StartY_LogY) - xMath.ALog10(StartY)) / (xMath.ALog10(EndY) - xMath.ALog10(StartY)) * PlotRect.Height)
               EndY_LogY = ActiveGraphPlotFunction.PlotPoints(PlotPointIndex + 1).Y * ActiveGraphPlotFunction.ScaleFactorY
               If EndY_LogY <= 0 Then
                 DrawEndPointMarker = False

@@ -150,9 +150,9 @@ Partial Public Class cGraph
         yip1 = PlotFunctionDefinition.PlotPoints.Item(i).Y * PlotFunctionDefinition.ScaleFactorY
       End If
 
-      ' A match needs y to lie in [yi + a, yip1 - a], which is the segment's y range shrunk by a
+      ' A match needs y to lie in [yi - a, yip1 + a], which is the segment's y range widened by a
       ' at each end.
-      If (yi <= y - a) AndAlso (yip1 >= y + a) Then
+      If (yi <= y + a) AndAlso (yip1 >= y - a) Then
         'interpolate, but note button up x value is not exactly at the endpoints, 
         'so some tolorance is needed here
 

@@ -16,6 +16,9 @@ Public Class cGraphAnnotationCollection
     'Specify class version
     Private Const s_ClassVersion As Integer = 1
 
+    'True while Read adds the stored annotations, so that Add keeps their own text and place
+    Private m_Reading As Boolean
+
 #End Region 'Class Setup Information
 
 #Region "New"
@@ -114,7 +117,9 @@ Public Class cGraphAnnotationCollection
             If ClassVersion = s_ClassVersion Then
 
                 'Read all of common properties
+                m_Reading = True
                 MyBase.Read(stream)
+                m_Reading = False
 
             Else
 
@@ -141,7 +146,8 @@ Public Class cGraphAnnotationCollection
             'Write class version (used for futural class variations)
             .Write("s_ClassVersion", s_ClassVersion)
 
-            'Write common properties
+            'Write common properties, after dropping deleted annotations, which Read would bring back alive
+            Clean()
             MyBase.Write(stream)
 
             .WriteEnd()
@@ -169,6 +175,7 @@ Public Class cGraphAnnotationCollection
         ' Me(Index) is taken from the index the base returns, so the With block edits the
         ' stored item.
         Index = MyBase.Add(value)
+        If m_Reading Then Return Index
         Graph = ContainerOfType(Of cGraph)()
 
         With Me(Index)

@@ -296,8 +296,7 @@ Public MustInherit Class cStream
             Dim val As Integer
             Read(itemtag, val)
 
-            ' Alpha is not stored, so every colour read back is fully opaque.
-            value = System.Drawing.ColorTranslator.FromOle(val)
+            value = System.Drawing.Color.FromArgb(val)
         End Sub
     End Class
     Public MustInherit Class cWriter
@@ -415,13 +414,13 @@ Public MustInherit Class cStream
             End If
         End Sub
         ''' <summary>
-        ''' ToOle puts red in the low byte: pure red gives 255 and pure blue gives &amp;HFF0000.
-        ''' Alpha is dropped.
+        ''' ToArgb keeps alpha in the high byte: opaque red gives &amp;HFFFF0000 and Transparent
+        ''' gives &amp;HFFFFFF.
         ''' </summary>
         Public Sub Write(ByVal itemtag As String, ByVal value As System.Drawing.Color) Implements IStreamWrite.Write
 
-            'sent color as RGB numeric
-            Write(itemtag, System.Drawing.ColorTranslator.ToOle(value))
+            'sent color as ARGB numeric
+            Write(itemtag, value.ToArgb())
         End Sub
     End Class
 End Class
