@@ -213,6 +213,16 @@ Public Class CoreJobTests
     End Sub
 
     <Fact>
+    Public Sub DampingConvertsByTheRatioOfLengthUnits()
+        NewModel()
+        With xApplication.ObjectModel.CurrentDisplayUnitSet(cDisplayUnit.eType.DampNLTrans)
+            .Length = cUnits.eLength.mm : .Force = cUnits.eForce.kN
+        End With
+        ' 1 kN-s/mm typed is 1000 kN-s/m in the database units.
+        Assert.Equal(1000.0, CDbl(cDisplayUnit.SetDisplayValue("1", cDisplayUnit.eType.DampNLTrans)), 9)
+    End Sub
+
+    <Fact>
     Public Sub CalculatorTakesFormulasUnitsAndFeetInches()
         NewModel()
         Dim Result As Double, Msg As String = ""
@@ -259,6 +269,20 @@ Public Class CoreJobTests
                                 Sub() b.Span = CDbl(CType(e.PropertyDescriptor.GetEditor(GetType(UITypeEditor)), UITypeEditor).EditValue(CType(e, ITypeDescriptorContext), CType(e, IServiceProvider), b.Span)))
             Assert.Equal(1524.0, Shown, 6)
             Assert.Equal(3.0, b.Span, 9)
+            f.Close()
+        End Using
+    End Sub
+
+    <Fact>
+    Public Sub GridCellReadsUnitsAgainstItsOwnUnitType()
+        NewModel()
+        Dim b = Beam("B1", 6.0)
+        Using f As New fPropGrid
+            f.PropertyGrid1.SelectedObject = b
+            f.Show()
+            Type(f.PropertyGrid1, "SpanLength", "2 m")
+            Answering(Nothing, Sub() Type(f.PropertyGrid1, "LineLoad", "3 kN/m"))
+            Assert.Equal(3.0, b.Load, 9)
             f.Close()
         End Using
     End Sub
@@ -326,6 +350,31 @@ Public Class CoreJobTests
         Dim Tools As New cTools
         Tools.Add(New cTool) : Tools.Add(New cTool)
         Assert.Equal(2, Enumerable.Count(Tools))
+    End Sub
+
+    <Fact>
+    Public Sub NamedCollectionKeepsItsIndexThroughCleanUndoAndAddCopy()
+        Dim MyModel = NewModel()
+        Dim Beams As New cBeams, NewPointers() As Integer = Nothing
+        For Each n In {"A1", "B2", "C3"} : Beams.Add(Beam(n, 1)) : Next
+        Beams(0).Alive = False
+        CType(Beams, IBaseCollection).Clean(NewPointers)
+        Assert.Same(Beams(1), Beams("C3"))
+        ' Undo puts the item from before the rename back through the interface slot.
+        MyModel.StartNextUndo("rename").Add(New cUndoAboutToModify(Beams, 0)) : Beams(0).Name = "B2x"
+        MyModel.Undo()
+        Assert.Same(Beams(0), Beams("B2"))
+        Beams(0).Name = "B2y"
+        Assert.Same(Beams(0), Beams("b2y"))
+        ' Add Copy in the collection dialog: the copy has a name of its own and this container.
+        Using d As New fPropGridBaseCollection
+            d.SetCollection(Beams, "", "Beams") : d.Show()
+            d.ListBox1.SelectedIndex = 1 : d.cmdAddCopy.PerformClick()
+            d.Close()
+        End Using
+        Assert.Equal("B2y C3 1", String.Join(" ", Beams.Select(Function(x) x.Name)))
+        Assert.Same(Beams(2), Beams("1"))
+        Assert.Same(Beams, Beams(2).Container)
     End Sub
 
     <Fact>

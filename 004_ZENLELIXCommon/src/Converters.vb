@@ -73,6 +73,7 @@ Public Class cDataGridViewConverter
       Next
 
       If cDisplayUnit.UnitsTypeIsText(UnitsType) Then Return value 'no Strings to convert
+      xApplication.Calculator.Settings.CalculatorUnitType = UnitsType 'text with units is read against this cell's unit type
 
       Dim s As String
       Dim IsUnitless As Boolean

@@ -127,9 +127,9 @@ Public MustInherit Class cModelBaseCollection(Of T As cModelBase)
             Return (m_Data.Item(n))
         End Get
         Set(ByVal value As cModelBase)
-            ' Unlike Item, this does not set Container. A value that is not a T is stored as
-            ' Nothing.
-            m_Data.Item(n) = TryCast(value, T)
+            ' Set through Item, so the container (and a named collection's name index) is set. A
+            ' value that is not a T makes CType throw.
+            Item(n) = CType(value, T)
         End Set
     End Property
 

@@ -456,12 +456,15 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
         Dim val As T
         For Each val In Me
             ' Names of dead items are removed while the items are still in the list, before the
-            ' base Clean runs.
+            ' base Clean runs; the names kept then get their new indexes.
             If Not val Is Nothing AndAlso Not val.Alive Then
                 m_SortedData.Remove(val.Name)
             End If
         Next
         MyBase.Clean(newPointers)
+        For Each val In Me
+            m_SortedData(val.Name) = Index(val)
+        Next
 
     End Sub
 

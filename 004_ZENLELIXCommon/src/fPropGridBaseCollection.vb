@@ -188,14 +188,11 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
         ' Copy the selected cmd object:
         i = GetCollectionIndex()
 
-        ' Add a cmd to the collection:
-        cmd = cObjectFactory.NewModelObject(m_CollectionItemType)
-        cmd.Alive = True
+        ' Add a clone of the selected item to the collection. The source is listed, so it is
+        ' Alive, and the clone shows up as the last list entry; a named collection's Add gives it
+        ' a default name when the source's name is taken.
+        cmd = m_CollectionBase(i).Clone
         m_CollectionBase.Add(cmd)
-        ' The factory object only reserves the new slot; it is replaced by a clone of the selected
-        ' item. The source is listed, so it is Alive, and the clone shows up as the last list
-        ' entry.
-        m_CollectionBase(m_CollectionBase.Count - 1) = m_CollectionBase(i).Clone
         ' Also add cmd to the arraylist:
         m_ArrayList.Add(m_CollectionBase(m_CollectionBase.Count - 1))
 

@@ -313,10 +313,11 @@ Public Class xForm
             btnOK = TryCast(containerControl, Button)
             If btnOK IsNot Nothing Then
                 btnOK.Width = CInt(btnOK.Width * dpi_ScaleX)
-                ' A button at the default height of 22 takes the combo height. A button already at
-                ' the combo height is left alone, and any other height is scaled.
+                ' A button at the default height of 22 takes the combo height, but never less than
+                ' 22. A button already at the combo height is left alone, and any other height is
+                ' scaled.
                 If btnOK.Height = stdButtonHeight Then
-                    btnOK.Height = aComboBox.Size.Height
+                    btnOK.Height = Math.Max(aComboBox.Size.Height, stdButtonHeight)
                 ElseIf btnOK.Height <> aComboBox.Size.Height Then
                     btnOK.Height = CInt(btnOK.Height * dpi_ScaleY)
                 End If
