@@ -132,6 +132,31 @@ Public Class ExchangeTests
     End Sub
 
     <Fact>
+    Public Sub ARefusedMaterialLeavesLaterObjectsTheirOwnMaterial()
+        Dim f As cEXRFile = SmallFile()
+        ' a steel with no strengths, which the host refuses, ahead of the concrete
+        f.NumberRevitMaterials = 2 : f.MaterialObjectNo = {0, 1, 2}
+        f.RevitMaterials = {New cRvtMaterial, New cRvtMaterial With {.ID = 10, .MaterialName = "S0", .MaterialType = 2,
+            .YoungsModulus = {0.0}, .ShearModulus = {0.0}}, f.RevitMaterials(1)}
+        f.RevitLines(1).Section.matNo = 2 : f.RevitWalls(1).matNo = 2 : f.RevitFloors(1).MatNo = 2
+        f.RevitLines(1).z1 = 20 : f.RevitLines(1).z2 = 20 ' off the other import's loads: imported frames stay listed
+        Dim model As New cSapModel
+        cEXRFile.warnings.Clear()
+        cSxRPoint.mSAPPointNames.Clear()
+        Dim exchange As New ExrSAPExchange With {.mSapModel = model}
+        exchange.CreateModel(Path.Combine(Path.GetTempPath(), "refused-test.sdb"), eUnits.kip_ft_F)
+        f.ImportIntoSAP(model, Box, Box, New CheckBox, Box, New CheckBox, New CheckBox)
+
+        Dim n As Integer, names() As String = Nothing, sec As String = "", auto As String = ""
+        Dim file As String = "", mat As String = "", t3, t2 As Double, color As Integer, notes As String = "", guid As String = ""
+        model.FrameObj.GetSection("101", sec, auto)
+        model.PropFrame.GetRectangle(sec, file, mat, t3, t2, color, notes, guid)
+        Assert.Equal("C4000", mat)
+        model.AreaObj.GetNameList(n, names)
+        Assert.Equal({"201", "301"}, names)
+    End Sub
+
+    <Fact>
     Public Sub ExportGivesLevelsAndRecords()
         Dim model As New cSapModel
         model.InitializeNewModel(eUnits.kip_ft_F)
@@ -181,6 +206,41 @@ Public Class ExchangeTests
         Assert.Equal({"DEAD", "LIVE"}, f.RevitLoadCases.Skip(1).Select(Function(c) c.Name))
         Assert.Equal(-4.0, f.RevitPointLoads(1).Fz)
         Assert.Equal(-0.5, f.RevitLineLoads(1).Fzj, 9)
+    End Sub
+
+    <Fact>
+    Public Sub FrameDrawnTopDownExportsItsEndDataOnTheRightEnd()
+        Dim model As New cSapModel
+        model.InitializeNewModel(eUnits.kip_ft_F)
+        model.File.NewBlank()
+        model.PropMaterial.SetMaterial("C4000", eMatType.Concrete)
+        model.PropFrame.SetRectangle("C12x12", "C4000", 1, 1)
+        Dim top As String = "", bottom As String = "", col As String = ""
+        model.PointObj.AddCartesian(0, 0, 12, top) : model.PointObj.AddCartesian(0, 0, 0, bottom)
+        model.FrameObj.AddByPoint(top, bottom, col, "C12x12") ' drawn from the top down
+        model.FrameObj.SetReleases(col, {False, False, False, False, False, True}, New Boolean(5) {}, New Double(5) {}, New Double(5) {})
+        model.FrameObj.SetEndLengthOffset(col, False, 1, 0, 0)
+        model.LoadPatterns.Add("LIVE", eLoadPatternType.LTYPE_LIVE)
+        model.FrameObj.SetLoadPoint(col, "LIVE", 1, 4, 0.25, 3)
+        model.FrameObj.SetLoadDistributed(col, "LIVE", 1, 4, 0, 0.25, 1, 2)
+
+        cRvtLevel.sapLevels.Clear() : cRvtLevel.sapCutoffLevels.Clear()
+        cRvtLevel.userLevelCutoffs = New SortedDictionary(Of Double, Double) From {{6, 0}, {12, 12}}
+        cRvtLevel.userLevelNames = New SortedDictionary(Of Double, String) From {{0, "Base"}, {12, "Roof"}}
+        cRvtMaterial.exportedMaterialIndices.Clear() : cRvtMaterial.processedMaterialTypes.Clear() : cRvtMaterial.exportedMaterialsList.Clear()
+        Dim f As New cEXRFile
+        f.RevitLines = New cRvtLine(1) {} : f.LineObjectNo = New Integer(1) {}
+        cRvtLine.ExportSAPFrameObjects(model, f, Box)
+        cRvtLoadCase.ExportSAPLoadPatterns(model, f)
+        cRvtPointLoad.ExportSAPPointLoads(model, f, Box, cRvtPointLoad.CountSAPPointPointLoads(model), cRvtPointLoad.CountSAPFramePointLoads(model))
+        cRvtLineLoad.ExportSAPFrameAndCableLineLoads(model, f, Box, cRvtLineLoad.CountSAPFrameLineLoads(model))
+
+        Dim line As cRvtLine = f.RevitLines(1)
+        Assert.Equal({0.0, 12.0}, {line.z1, line.z2})
+        Assert.Equal({0, 0, 0, 0, 0, 0, 2}, line.IR) ' the top end's release
+        Assert.Equal({12.0, 11.0}, {line.RigidLinkJ.z1, line.RigidLinkJ.z2}) ' the top end's offset
+        Assert.Equal(9.0, f.RevitPointLoads(1).Z, 9)
+        Assert.Equal({12.0, 9.0}, {f.RevitLineLoads(1).zi, f.RevitLineLoads(1).zj})
     End Sub
 
     ' ---- the rules the jobs rest on ----

@@ -164,8 +164,9 @@ Friend Structure cRvtLine
         Try
             Dim pt1, pt2 As Point3D
             Dim beta As Double
+            Dim swapped As Boolean
 
-            If Not GetSAPFrameObjectCoords(model, name, pt1, pt2, beta) OrElse _
+            If Not GetSAPFrameObjectCoords(model, name, pt1, pt2, beta, swapped) OrElse _
                 Point3DCompare.SharedCompare(pt1, pt2, -1) = 0 Then
                 Return Nothing
             End If
@@ -198,6 +199,11 @@ Friend Structure cRvtLine
             Dim csys As String = ""
             Ret = model.FrameObj.GetInsertionPoint(name, cp, b1, b2, offset1, offset2, csys)
             If Ret <> 0 Then cEXRFile.AddExportWarning("Unable to get Frame object insertion point", name, pt1, pt2)
+            If swapped Then
+                Dim offset() As Double = offset2
+                offset2 = offset1
+                offset1 = offset
+            End If
             Dim vec1I As New Vector3D(offset1(0), offset1(1), offset1(2))
             Dim vec1J As New Vector3D(offset2(0), offset2(1), offset2(2))
             ' Local offsets are turned into global ones using the member axes. Multiplying a
@@ -217,6 +223,11 @@ Friend Structure cRvtLine
             Dim squashed As Boolean = False
             Dim sqrtI, sqrtJ, off3 As Double
             Ret = model.FrameObj.GetEndLengthOffset(name, squashed, sqrtI, sqrtJ, off3)
+            If swapped Then
+                Dim sqrt As Double = sqrtJ
+                sqrtJ = sqrtI
+                sqrtI = sqrt
+            End If
             If sqrtI <> 0 Then vec1I = vec1I + CType(sqrtI * v2, Vector3D)
             If sqrtJ <> 0 Then vec1J = vec1J - CType(sqrtJ * v2, Vector3D)
 
@@ -286,7 +297,7 @@ Friend Structure cRvtLine
 
             ' Create a Revit rvtLineObject
             Dim Sxr_line As New cRvtLine
-            Sxr_line.Initialize(name, lineGuid, -1, pt1, pt2, beta, relI, relJ, Sxr_line_section, matNo, cp)
+            Sxr_line.Initialize(name, lineGuid, -1, pt1, pt2, beta, If(swapped, relJ, relI), If(swapped, relI, relJ), Sxr_line_section, matNo, cp)
             Sxr_line.SetRigidLinks(vec1I, vec1J)
 
             ' Add the new cRvtLineObject to exr file
@@ -318,10 +329,12 @@ Friend Structure cRvtLine
 
     ''' <summary>
     ''' Reads both end points and the beta angle in radians. Returns False only when point names or
-    ''' coordinates cannot be read, and each such failure leaves an export warning.
+    ''' coordinates cannot be read, and each such failure leaves an export warning. swapped tells
+    ''' whether pt1 is SAP2000's J end.
     ''' </summary>
     Public Shared Function GetSAPFrameObjectCoords(ByVal model As cSapModel, ByVal name As String, _
-                                                     ByRef pt1 As Point3D, ByRef pt2 As Point3D, ByRef beta As Double) As Boolean
+                                                     ByRef pt1 As Point3D, ByRef pt2 As Point3D, ByRef beta As Double, _
+                                                     Optional ByRef swapped As Boolean = False) As Boolean
 
         ' Get the points
         Dim pointName1 As String = Nothing
@@ -343,7 +356,8 @@ Friend Structure cRvtLine
         End If
         ' Makes pt1 the lower end. When both ends are at the same height, SAP2000's I-J order is
         ' kept.
-        If pt2.Z < pt1.Z Then
+        swapped = pt2.Z < pt1.Z
+        If swapped Then
             Dim pt As Point3D = pt2
             pt2 = pt1
             pt1 = pt

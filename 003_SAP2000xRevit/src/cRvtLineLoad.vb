@@ -218,7 +218,8 @@ Friend Structure cRvtLineLoad
 
         Dim myiCoord, myjCoord As Point3D
         Dim myFromRvtGridShiftCorX As Double = 0.0
-        If Not cRvtLine.GetSAPFrameObjectCoords(model, frameName, myiCoord, myjCoord, myFromRvtGridShiftCorX) Then
+        Dim mySwapped As Boolean
+        If Not cRvtLine.GetSAPFrameObjectCoords(model, frameName, myiCoord, myjCoord, myFromRvtGridShiftCorX, mySwapped) Then
             cEXRFile.AddExportWarning("Unable to retrieve Frame object coordinates and omitting its distributed loads", frameName, Nothing, Nothing)
             Return 0
         End If
@@ -286,8 +287,8 @@ Friend Structure cRvtLineLoad
             End If
             Dim myValue1 As Double = myVal1(i)
             Dim myValue2 As Double = myVal2(i)
-            Dim myRelDist1Val As Double = myRelDist1(i)
-            Dim myRelDist2Val As Double = myRelDist2(i)
+            Dim myRelDist1Val As Double = If(mySwapped, 1 - myRelDist1(i), myRelDist1(i))
+            Dim myRelDist2Val As Double = If(mySwapped, 1 - myRelDist2(i), myRelDist2(i))
             Dim myDirection As Integer = myDirections(i)
             Dim myLoadType As Integer = myLoadTypes(i)
             Dim myLoc1 As Point3D = myLineRefSeg.PointFromRatio(myRelDist1Val)
