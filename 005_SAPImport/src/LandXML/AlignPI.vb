@@ -90,8 +90,8 @@ Public Class AlignPI
             If reader.NodeType = XmlNodeType.Element Then
                 Select Case reader.Name
                     Case "Station"
-                        ' Reads the text and moves the reader past the Station end tag.
-                        m_Station = reader.ReadElementContentAsDouble
+                        ' Reads the text and leaves the reader on the Station end tag.
+                        m_Station = XmlConvert.ToDouble(reader.ReadString)
                     Case "PI"
                         m_PI.ReadPoint(reader)
                     Case "InSpiral"

@@ -124,14 +124,14 @@ Namespace LandXML
 
         ''' <summary>
         ''' Expects the reader on the curve's start element. All attributes are read before
-        ''' ReadElementContentAsString, because that call consumes the element and moves the reader
-        ''' past it, after which GetAttribute no longer sees them.
+        ''' ReadString, because that call moves the reader onto the end tag, after which GetAttribute
+        ''' no longer sees them.
         ''' </summary>
         Sub ReadUnsymParaCurve(ByVal reader As XmlReader)
             m_LengthIn = CType(reader.GetAttribute("lengthIn", ""), Double)
             m_LengthOut = CType(reader.GetAttribute("lengthOut", ""), Double)
             Desc = reader.GetAttribute("desc", "")
-            Dim line As String = reader.ReadElementContentAsString
+            Dim line As String = reader.ReadString
             ' The text is split on single spaces only, so the first token must be the station and
             ' the second the elevation: "1250.0 312.75" gives Station 1250.0 and Elevation 312.75.
             ' A leading or doubled space yields an empty token that fails conversion, and fewer

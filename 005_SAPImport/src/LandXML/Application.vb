@@ -92,7 +92,9 @@ Public Class Application
         ' it is not a valid date.
         If reader.GetAttribute("timeStamp", "") <> Nothing Then m_TimeStamp = reader.GetAttribute("timeStamp", "")
 
-        ' Author is the only child kept. Other elements are skipped until the Application end tag.
+        ' Author is the only child kept. Other elements are skipped until the Application end tag,
+        ' which an empty Application element does not have.
+        If reader.IsEmptyElement Then Exit Sub
         While reader.Read
             If reader.NodeType = XmlNodeType.Element Then
                 Select Case reader.Name

@@ -110,8 +110,8 @@ Public Class Chain
 #End Region
 
     ''' <summary>
-    ''' All attributes are read first, because ReadElementContentAsString moves the reader off the
-    ''' Chain element and past its end tag.
+    ''' All attributes are read first, because ReadString moves the reader off the Chain element
+    ''' onto its end tag.
     ''' </summary>
     Public Sub ReadChain(ByVal reader As XmlReader)
         Me.Name = reader.GetAttribute("name", "")
@@ -131,7 +131,7 @@ Public Class Chain
         m_Zone = reader.GetAttribute("zone", "")
         m_Status = Helper.GetObservationStatusType(reader.GetAttribute("status", ""))
 
-        Dim stringData As String = reader.ReadElementContentAsString
+        Dim stringData As String = reader.ReadString
 
         Dim CoordArray() As String
         ' Splitting on a single space keeps empty entries. "P1  P2" gives P1, an empty string and

@@ -41,7 +41,7 @@ Public Class CircCurve
         m_Radius = reader.GetAttribute("radius", "")
         Me.Desc = reader.GetAttribute("desc", "")
 
-        Dim stringData As String = reader.ReadElementContentAsString
+        Dim stringData As String = reader.ReadString
 
         Dim CoordArray() As String
         CoordArray = stringData.Split(" ")

@@ -234,7 +234,7 @@ Namespace LandXML
                 If reader.NodeType = Xml.XmlNodeType.Element Then
                     Select Case reader.Name
                         Case "Start"
-                            ' ReadPoint consumes the point element through its end tag.
+                            ' ReadPoint reads the point element up to its end tag.
                             Me.m_StartP.ReadPoint(reader)
                         Case "Center"
                             Me.m_CenterP.ReadPoint(reader)

@@ -16,7 +16,7 @@ Namespace LandXML
         Public Sub ReadPVI(ByVal reader As System.Xml.XmlReader)
             Me.Desc = reader.GetAttribute("desc", "")
 
-            Dim coords As String = reader.ReadElementContentAsString
+            Dim coords As String = reader.ReadString
             Dim aCoords() As String = coords.Split(" ")
             Me.Station = aCoords(0)
             Me.Elevation = aCoords(1)

@@ -22,14 +22,14 @@ Namespace LandXML
         End Sub
 
         ''' <summary>
-        ''' Length and desc are read first because ReadElementContentAsString moves past the
-        ''' element. For example, the text "1200 85.4" gives Station 1200 and Elevation 85.4.
+        ''' Length and desc are read first because ReadString moves onto the element's end
+        ''' tag. For example, the text "1200 85.4" gives Station 1200 and Elevation 85.4.
         ''' </summary>
         Public Sub ReadParaCurve(ByVal reader As System.Xml.XmlReader)
             Me.m_Length = reader.GetAttribute("length", "")
             Me.Desc = reader.GetAttribute("desc", "")
 
-            Dim coords As String = reader.ReadElementContentAsString
+            Dim coords As String = reader.ReadString
             Dim aCoords() As String = coords.Split(" ")
             Me.Station = aCoords(0)
             Me.Elevation = aCoords(1)

@@ -37,11 +37,11 @@ Namespace LandXML
 
         ''' <summary>
         ''' Reads values two at a time, so "0 100 50 102" gives (0, 100) and (50, 102). An odd
-        ''' number of values makes aCoord(i + 1) throw on the last pair. Consumes the element
-        ''' through its end tag.
+        ''' number of values makes aCoord(i + 1) throw on the last pair. Leaves the reader on
+        ''' the end tag.
         ''' </summary>
         Public Sub ReadPntList2D(ByVal reader As System.Xml.XmlReader)
-            Dim coords As String = reader.ReadElementContentAsString
+            Dim coords As String = reader.ReadString
             Dim aCoord() As String = coords.Split(" ")
             For i As Integer = 0 To aCoord.Count - 1 Step 2
                 Dim newPoint As New Point2D

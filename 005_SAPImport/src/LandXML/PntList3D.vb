@@ -48,10 +48,10 @@ Namespace LandXML
         ''' <summary>
         ''' Reads values three at a time in northing, easting, elevation order, so "10 20 5 11 21 6"
         ''' gives (10, 20, 5) and (11, 21, 6). A count that is not a multiple of three throws on the
-        ''' last group. Consumes the element through its end tag.
+        ''' last group. Leaves the reader on the end tag.
         ''' </summary>
         Public Sub ReadPntList3D(ByVal reader As System.Xml.XmlReader)
-            Dim coords As String = reader.ReadElementContentAsString
+            Dim coords As String = reader.ReadString
             Dim aCoord() As String = coords.Split(" ")
             For i As Integer = 0 To aCoord.Count - 1 Step 3
                 Dim newPoint As New Point3D

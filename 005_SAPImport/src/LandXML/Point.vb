@@ -224,8 +224,9 @@ Namespace LandXML
 #Region "Sub-routines"
         ''' <summary>
         ''' Expects the reader on the point's start element. Every attribute is read before
-        ''' ReadElementContentAsString, because that call moves the reader past the end tag and the
-        ''' attributes are gone. On return the reader is on the node after the end tag.
+        ''' ReadString, because that call moves the reader onto the end tag and the attributes are
+        ''' gone. On return the reader is on the end tag (or still on an empty element), so the
+        ''' caller's next Read reaches the node after it.
         ''' </summary>
         Public Sub ReadPoint(ByVal reader As System.Xml.XmlReader)
             Me.Name = reader.GetAttribute("name", "")
@@ -256,7 +257,7 @@ Namespace LandXML
             Me.EastingStdError = reader.GetAttribute("eastingStdError", "")
             Me.ElevationStdError = reader.GetAttribute("elevationStdError", "")
 
-            Dim coord As String = reader.ReadElementContentAsString
+            Dim coord As String = reader.ReadString
             ' A point given only by pntRef has no text; ImportLandXML looks it up by name.
             If Trim(coord) = "" Then Return
             ' Values must be separated by single spaces. Repeated, leading or trailing spaces give

@@ -63,7 +63,7 @@ Namespace LandXML
             Do While reader.Read
                 If reader.NodeType = Xml.XmlNodeType.Element Then
                     Select Case reader.Name
-                        ' PVI and ParaCurve read their element's text through its end tag, so the
+                        ' PVI and ParaCurve read their element's text up to its end tag, so the
                         ' next Read here lands after that element and not inside it.
                         Case "PVI"
                             Dim pviPart As New PVI

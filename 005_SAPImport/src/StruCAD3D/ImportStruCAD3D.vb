@@ -18,6 +18,8 @@ Friend Module ImportStruCAD3D
     Private coords As Dictionary(Of String, Double())
     ' material values -> host material name, so equal materials are made once
     Private materials As Dictionary(Of String, String)
+    ' group id -> host frame section name, plate group id -> host shell property name
+    Private sections, shells As Dictionary(Of String, String)
     Private fProp, fModulus, fDensity, fTemperature As Double
 
     Public Function ImportStruCAD3DToSAP2000(ByVal inModel As Model, ByVal SAP2000Model As cSapModel, ByVal inLog As ImportLog) As Boolean
@@ -27,6 +29,8 @@ Friend Module ImportStruCAD3D
         points = New Dictionary(Of String, String)
         coords = New Dictionary(Of String, Double())
         materials = New Dictionary(Of String, String)
+        sections = New Dictionary(Of String, String)
+        shells = New Dictionary(Of String, String)
         Try
             log.AppendLog("")
             log.AppendLog("Importing StruCAD*3D model...")
@@ -36,8 +40,8 @@ Friend Module ImportStruCAD3D
                 fProp = GetLengthFactor(.MemberProperty, dbLengthUnits)
                 fModulus = GetForceFactor(.ModulusForce, dbForceUnits) / GetLengthFactor(.ModulusArea, dbLengthUnits) ^ 2
                 fDensity = GetForceFactor(.DensityForce, dbForceUnits) / GetLengthFactor(.DensityVolume, dbLengthUnits) ^ 3
-                ' A thermal coefficient is kept only when file and model share the temperature unit.
-                fTemperature = GetTemperatureFactor(.Temperature, dbTemperatureUnits)
+                ' A thermal coefficient is per degree, and one degree Celsius is 1.8 degrees Fahrenheit.
+                fTemperature = If(.Temperature = dbTemperatureUnits, 1, If(.Temperature = TemperatureUnit.Fahrenheit, 1.8, 1 / 1.8))
             End With
             ImportJoints()
             ImportSections()
@@ -63,6 +67,17 @@ Friend Module ImportStruCAD3D
     Private Sub LogWarning(ByVal text As String)
         log.AppendLog("WARNING: " & text, LogMessageType.WarningMsg)
     End Sub
+
+    ''' <summary>name, or name_2, name_3... when held finds a property of that name in the model.</summary>
+    Private Function FreeName(ByVal name As String, ByVal held As Func(Of String, Boolean)) As String
+        Dim n As Integer = 1
+        Dim result As String = name
+        While held(result)
+            n += 1
+            result = name & "_" & n
+        End While
+        Return result
+    End Function
 
     ''' <summary>Host point of a joint id, or "" (which the host rejects) when there is none.</summary>
     Private Function HostPoint(ByVal jointId As String) As String
@@ -118,7 +133,12 @@ Friend Module ImportStruCAD3D
                                  ByVal alpha As Double, ByVal owner As String) As String
         Dim key As String = matType & "|" & e & "|" & nu & "|" & density & "|" & alpha
         If materials.ContainsKey(key) Then Return materials(key)
-        Dim name As String = If(matType = eMatType.Concrete, "CONC", "STEEL") & (materials.Count + 1)
+        ' The number goes past names the model already holds, such as those of an earlier import.
+        Dim n As Integer = materials.Count + 1
+        While sap.PropMaterial.GetType(If(matType = eMatType.Concrete, "CONC", "STEEL") & n, Nothing, Nothing) = 0
+            n += 1
+        End While
+        Dim name As String = If(matType = eMatType.Concrete, "CONC", "STEEL") & n
         If e <= 0 Then LogWarning("no elastic modulus given for " & owner & ".")
         If density <= 0 Then LogWarning("no weight density given for " & owner & "; its self weight is zero.")
         If sap.PropMaterial.SetMaterial(name, matType) <> 0 OrElse
@@ -141,12 +161,13 @@ Friend Module ImportStruCAD3D
                 Continue For
             End If
             made.Add(g.GroupId)
+            sections(g.GroupId) = FreeName(g.GroupId, Function(x) sap.PropFrame.GetType(x, Nothing) = 0)
             g.AnalysisMaterial = AddMaterial(eMatType.Steel, g.ElasticModulus, If(g.ShearModulus > 0, g.ElasticModulus / (2 * g.ShearModulus) - 1, 0.3),
                                              If(g.SteelDensity >= 0, g.SteelDensity, model.Ldopt.SteelDensity), model.Tmpopt.CoefficientSteel, "group " & g.GroupId)
             If g.TubeOuterDiameter > 0 Then
-                ret = sap.PropFrame.SetPipe(g.GroupId, g.AnalysisMaterial, g.TubeOuterDiameter * fProp, g.TubeWallThickness * fProp)
+                ret = sap.PropFrame.SetPipe(sections(g.GroupId), g.AnalysisMaterial, g.TubeOuterDiameter * fProp, g.TubeWallThickness * fProp)
             Else
-                ret = AddSection(g.GroupId, g.SectionId, g.AnalysisMaterial)
+                ret = AddSection(sections(g.GroupId), g.SectionId, g.AnalysisMaterial)
             End If
             If ret <> 0 Then LogError("section " & g.SectionId & " of group " & g.GroupId & " not found or not valid")
         Next
@@ -154,20 +175,22 @@ Friend Module ImportStruCAD3D
             Dim c As Cgrp = model.Cgrps(i)
             If made.Contains(c.GroupId) Then Continue For
             made.Add(c.GroupId)
+            sections(c.GroupId) = FreeName(c.GroupId, Function(x) sap.PropFrame.GetType(x, Nothing) = 0)
             c.AnalysisMaterial = AddMaterial(eMatType.Concrete, c.ElasticModulus, If(c.ShearModulus > 0, c.ElasticModulus / (2 * c.ShearModulus) - 1, 0.2),
                                              If(c.WeightDensity >= 0, c.WeightDensity, model.Ldopt.ConcreteDensity), model.Tmpopt.CoefficientConcrete, "group " & c.GroupId)
             If c.Width > 0 Then
-                ret = sap.PropFrame.SetRectangle(c.GroupId, c.AnalysisMaterial, c.Depth * fProp, c.Width * fProp)
+                ret = sap.PropFrame.SetRectangle(sections(c.GroupId), c.AnalysisMaterial, c.Depth * fProp, c.Width * fProp)
             ElseIf c.Depth > 0 Then
-                ret = sap.PropFrame.SetCircle(c.GroupId, c.AnalysisMaterial, c.Depth * fProp)
+                ret = sap.PropFrame.SetCircle(sections(c.GroupId), c.AnalysisMaterial, c.Depth * fProp)
             Else
-                ret = AddSection(c.GroupId, c.SectionLabel, c.AnalysisMaterial)
+                ret = AddSection(sections(c.GroupId), c.SectionLabel, c.AnalysisMaterial)
             End If
             If ret <> 0 Then LogError("section of concrete group " & c.GroupId & " not found or not valid")
         Next
         For i = 0 To model.NumberOfPgrups - 1
             Dim p As Pgrup = model.Pgrups(i)
-            If AddShell(p.PlateGroupId, p, Nothing) <> 0 Then LogError("creating shell property of plate group " & p.PlateGroupId)
+            If Not shells.ContainsKey(p.PlateGroupId) Then shells(p.PlateGroupId) = FreeName(p.PlateGroupId, Function(x) sap.PropArea.GetType(x, Nothing) = 0)
+            If AddShell(shells(p.PlateGroupId), p, Nothing) <> 0 Then LogError("creating shell property of plate group " & p.PlateGroupId)
         Next
     End Sub
 
@@ -232,7 +255,7 @@ Friend Module ImportStruCAD3D
             m.AnalysisId = name
             Dim a() As Double = coords(m.JointI), b() As Double = coords(m.JointJ)
             m.Length = Math.Sqrt((b(0) - a(0)) ^ 2 + (b(1) - a(1)) ^ 2 + (b(2) - a(2)) ^ 2)
-            If sap.FrameObj.SetSection(name, m.GroupId) <> 0 Then LogError("group " & m.GroupId & " of member " & name & " has no section")
+            If sap.FrameObj.SetSection(name, If(sections.ContainsKey(m.GroupId), sections(m.GroupId), m.GroupId)) <> 0 Then LogError("group " & m.GroupId & " of member " & name & " has no section")
             Dim ii(5), jj(5) As Boolean
             Dim startValue(5), endValue(5) As Double
             For k = 0 To 5
@@ -287,9 +310,9 @@ Friend Module ImportStruCAD3D
                 LogError("plate group " & p.PlateGroupId & " of plate " & p.Name & " not found")
                 Continue For
             End If
-            Dim prop As String = p.PlateGroupId
+            Dim prop As String = shells(p.PlateGroupId)
             If p.PlateThickness > 0 Or p.ElasticModulus > 0 Or p.PoissonsRatio > 0 Or p.SteelDensity >= 0 Then
-                prop = "PL" & p.Name
+                prop = FreeName("PL" & p.Name, Function(x) sap.PropArea.GetType(x, Nothing) = 0)
                 If AddShell(prop, g, p) <> 0 Then LogError("creating shell property of plate " & p.Name)
             End If
             n = If(p(3) = "", 3, 4)
