@@ -390,10 +390,17 @@ Public Class cReadMaterialLibrary
                         ' Using closes the file even when a validation error or an invalid element
                         ' throws partway through.
                         Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(_FileName, settings)
-                            While (reader.Read())
+                            ' A value read below already leaves the reader on the next node, so the
+                            ' loop reads on only while the reader is still where the checks found it.
+                            Dim Here As IXmlLineInfo = CType(reader, IXmlLineInfo)
+                            Dim Line As Integer = 0
+                            Dim Pos As Integer = 0
+                            While (Here.LineNumber <> Line OrElse Here.LinePosition <> Pos OrElse reader.Read())
                                 ' Skips whitespace, comments and processing instructions, so the
                                 ' checks below see element and end-element nodes.
                                 reader.MoveToContent()
+                                Line = Here.LineNumber
+                                Pos = Here.LinePosition
                                 If reader.NodeType = XmlNodeType.Element Then
                                     ' StrComp with CompareMethod.Text ignores case, so every
                                     ' element and attribute name below matches in any case. These
@@ -796,6 +803,8 @@ Public Class cReadMaterialLibrary
                                         IsDefaultRegion = False
                                     End If
                                 End If
+                                ' From the attributes read above back to their element
+                                reader.MoveToElement()
                             End While
                         End Using
                     Catch ex As Exception
@@ -850,7 +859,7 @@ Public Class cReadMaterialLibrary
                 materialType = OutMaterialsArray.QuickMaterial(entriesRead).Type
                 defaultRegionForStandard = OutMaterialsArray.QuickMaterial(entriesRead).Region(0).ToLower()
                 defaultMaterialStandardForType = OutMaterialsArray.QuickMaterial(entriesRead).Standard(0).ToLower()
-                defaultMaterialForType = OutMaterialsArray.QuickMaterial(entriesRead).Grade(0).ToLower()
+                defaultMaterialForType = LCase(OutMaterialsArray.QuickMaterial(entriesRead).Grade(0))
                 ' Region and standard are passed lower-cased, and the grade is compared
                 ' lower-cased, so matching ignores case.
                 SetDefaultMaterialForTypeInStandard(OutMaterialsArray, _
@@ -912,7 +921,7 @@ Public Class cReadMaterialLibrary
             If 0 = StrComp(region, OutMaterialsArray.QuickMaterial(entriesRead).Region(0).ToLower(), CompareMethod.Text) Then
                 If 0 = StrComp(standard, OutMaterialsArray.QuickMaterial(entriesRead).Standard(0).ToLower(), CompareMethod.Text) Then
                     If (OutMaterialsArray.QuickMaterial(entriesRead).Type = materialType) Then
-                        If (OutMaterialsArray.QuickMaterial(entriesRead).Grade(0).ToLower() = defaultMaterialForType) Then
+                        If (LCase(OutMaterialsArray.QuickMaterial(entriesRead).Grade(0)) = defaultMaterialForType) Then
                             OutMaterialsArray.QuickMaterial(entriesRead).IsDefaultMaterial = True
                         Else
                             OutMaterialsArray.QuickMaterial(entriesRead).IsDefaultMaterial = False

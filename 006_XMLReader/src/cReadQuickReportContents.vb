@@ -106,10 +106,17 @@ Public Class cReadQuickReportContents
             ReportItemData.Initialize()
 
             Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(FName, settings)
-                While reader.Read()
+                ' A value read below already leaves the reader on the next node, so the loop reads
+                ' on only while the reader is still where the name checks found it.
+                Dim Here As IXmlLineInfo = CType(reader, IXmlLineInfo)
+                Dim Line As Integer = 0
+                Dim Pos As Integer = 0
+                While Here.LineNumber <> Line OrElse Here.LinePosition <> Pos OrElse reader.Read()
                     ' MoveToContent skips whitespace, comments and processing instructions, so
                     ' only content nodes reach the name checks.
                     reader.MoveToContent()
+                    Line = Here.LineNumber
+                    Pos = Here.LinePosition
                     If reader.NodeType = XmlNodeType.Element Then
 
                         ' Option Compare Text makes these StrComp calls ignore case, so "Item" and
@@ -310,7 +317,7 @@ Public Class cReadQuickReportContents
                             ElseIf Text Then
                                 ReportItemData.ReportText(ReportItemData.NumberReportTexts).NumberBlankLinesBefore = reader.ReadElementContentAsInt()
                             ElseIf More Then
-                                ReportItemData.ReportOtherItem(ReportItemData.NumberReportOtherItems).NumberBlankLinesBefore = CInt(reader.ReadElementContentAsBoolean())
+                                ReportItemData.ReportOtherItem(ReportItemData.NumberReportOtherItems).NumberBlankLinesBefore = reader.ReadElementContentAsInt()
                             End If
                         ElseIf StrComp("blank_line_after", reader.Name) = 0 Then
                             If Section Then
@@ -322,7 +329,7 @@ Public Class cReadQuickReportContents
                             ElseIf Text Then
                                 ReportItemData.ReportText(ReportItemData.NumberReportTexts).NumberBlankLinesAfter = reader.ReadElementContentAsInt()
                             ElseIf More Then
-                                ReportItemData.ReportOtherItem(ReportItemData.NumberReportOtherItems).NumberBlankLinesAfter = CInt(reader.ReadElementContentAsBoolean())
+                                ReportItemData.ReportOtherItem(ReportItemData.NumberReportOtherItems).NumberBlankLinesAfter = reader.ReadElementContentAsInt()
                             End If
 
                         ElseIf StrComp("source", reader.Name) = 0 Then

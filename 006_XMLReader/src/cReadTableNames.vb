@@ -106,11 +106,19 @@ Public Class cReadTableNames
             'Create the reader for the file
             Using reader As System.Xml.XmlReader = System.Xml.XmlReader.Create(FName, settings)
 
+                ' A value read below already leaves the reader on the next node, so the loop reads
+                ' on only while the reader is still where the branches found it.
+                Dim Here As IXmlLineInfo = CType(reader, IXmlLineInfo)
+                Dim Line As Integer = 0
+                Dim Pos As Integer = 0
+
                 'Read the nodes
-                Do While (reader.Read())
+                Do While (Here.LineNumber <> Line OrElse Here.LinePosition <> Pos OrElse reader.Read())
 
                     ' Skips whitespace and comments so that reader.Name is the next element.
                     reader.MoveToContent()
+                    Line = Here.LineNumber
+                    Pos = Here.LinePosition
 
                     'check node type
                     If reader.NodeType = XmlNodeType.Element Then
