@@ -134,11 +134,12 @@ Friend Module ImportStruCAD3D
         Dim key As String = matType & "|" & e & "|" & nu & "|" & density & "|" & alpha
         If materials.ContainsKey(key) Then Return materials(key)
         ' The number goes past names the model already holds, such as those of an earlier import.
+        Dim prefix As String = If(matType = eMatType.Concrete, "CONC", "STEEL")
         Dim n As Integer = materials.Count + 1
-        While sap.PropMaterial.GetType(If(matType = eMatType.Concrete, "CONC", "STEEL") & n, Nothing, Nothing) = 0
+        While sap.PropMaterial.GetType(prefix & n, Nothing, Nothing) = 0
             n += 1
         End While
-        Dim name As String = If(matType = eMatType.Concrete, "CONC", "STEEL") & n
+        Dim name As String = prefix & n
         If e <= 0 Then LogWarning("no elastic modulus given for " & owner & ".")
         If density <= 0 Then LogWarning("no weight density given for " & owner & "; its self weight is zero.")
         If sap.PropMaterial.SetMaterial(name, matType) <> 0 OrElse
