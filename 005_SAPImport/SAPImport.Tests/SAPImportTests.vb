@@ -70,9 +70,15 @@ Public Class SAPImportTests
         Dim m As cSapModel = NewModel()
         Dim elevations As New List(Of String), shown As New List(Of String)
         Dim placed As List(Of String) = PlaceSchemas()
+        ' A3 has two unsymmetric curves one after the other, between tangents of +3 %, -2 % and +1 %.
+        Dim withA3 As String = Path.Combine(Path.GetTempPath(), "sapimport-a3.xml")
+        File.WriteAllText(withA3, File.ReadAllText(Path.Combine(Data, "alignments.xml")).Replace("</Alignments>",
+            "<Alignment name=""A3"" length=""700"" staStart=""0""><CoordGeom><Line><Start>2000 4000</Start><End>2000 4700</End></Line></CoordGeom>" &
+            "<Profile name=""P""><ProfAlign name=""D""><PVI>0 100</PVI><UnsymParaCurve lengthIn=""80"" lengthOut=""40"">200 106</UnsymParaCurve>" &
+            "<UnsymParaCurve lengthIn=""60"" lengthOut=""100"">400 102</UnsymParaCurve><PVI>700 105</PVI></ProfAlign></Profile></Alignment></Alignments>"))
         Using log As ImportLog = NewLog(FileType.LandXML), t As New Timer With {.Interval = 50}
             Dim x As New LandXML.LandXML
-            Assert.True(LandXML.ReadLandXML.ReadLandXMLFile(Path.Combine(Data, "alignments.xml"), x, log))
+            Assert.True(LandXML.ReadLandXML.ReadLandXMLFile(withA3, x, log))
             ' Answers the dialogs as a user taking the defaults: every alignment, then OK for each.
             AddHandler t.Tick, Sub()
                                    For Each f As Form In Application.OpenForms.Cast(Of Form)().ToList()
@@ -100,9 +106,9 @@ Public Class SAPImportTests
         End Using
         placed.ForEach(AddressOf File.Delete)
         ' The second alignment has no elevation of its own.
-        Assert.Equal({"100", "Not specified"}, elevations)
+        Assert.Equal({"100", "Not specified", "100"}, elevations)
         Dim lines = Saved(m, "RefLineRec")
-        Assert.Equal(2, lines.Count)
+        Assert.Equal(3, lines.Count)
         Dim a1 = lines.First(Function(r) r("Name") = "A1")
         Assert.Equal("8:0|0|1|0|0|2|0|0", a1("PType"))
         Dim px = Values(a1("PX")), py = Values(a1("PY")), pv1 = Values(a1("PV1")), pv2 = Values(a1("PV2"))
@@ -124,6 +130,10 @@ Public Class SAPImportTests
         Assert.Equal(-4 / (200 * 0.3048), Values(a1("EV2"))(1), 6)
         ' A2 starts at the referenced point P1.
         Assert.Equal(4000 * 0.3048, Values(lines.First(Function(r) r("Name") = "A2")("PX"))(0), 6)
+        ' A3's four halves sit on the tangents, with the grade changes of those tangents (file in feet).
+        Dim a3 = lines.First(Function(r) r("Name") = "A3")
+        Assert.Equal({100.0, 104.8, 105.6, 102.6, 102.5, 105.0}, Values(a3("EZ")).Select(Function(z) Math.Round(z / 0.3048, 6)))
+        Assert.Equal({0.0, -0.020833, -0.083333, 0.03125, 0.01125, 0.0}, Values(a3("EV2")).Select(Function(v) Math.Round(v * 0.3048, 6)))
     End Sub
 
     <Fact>
@@ -227,11 +237,11 @@ Public Class SAPImportTests
     End Sub
 
     <Fact>
-    Public Sub LandXmlRead_TakesCompactFilesAndAnEmptyApplication()
+    Public Sub LandXmlRead_TakesCompactFilesAndAnEmptyApplicationOrCgPoints()
         Dim placed As List(Of String) = PlaceSchemas()
         Dim compact As String = Path.Combine(Path.GetTempPath(), "sapimport-compact.xml")
         File.WriteAllText(compact, Text.RegularExpressions.Regex.Replace(File.ReadAllText(Path.Combine(Data, "alignments.xml")), ">\s+<", "><").
-                          Replace("<Units>", "<Application name=""Exporter"" version=""1""/><Units>"))
+                          Replace("<Units>", "<Application name=""Exporter"" version=""1""/><Units>").Replace("<Alignments", "<CgPoints/><Alignments"))
         Using log As ImportLog = NewLog(FileType.LandXML)
             Dim x As New LandXML.LandXML
             Assert.True(LandXML.ReadLandXML.ReadLandXMLFile(compact, x, log))

@@ -91,8 +91,8 @@ Public Class CgPointGroup
 #End Region
 
     ''' <summary>
-    ''' Reads until the CgPoints end tag. A nested CgPoints is read recursively and consumes its own
-    ''' end tag, so the outer group does not stop early.
+    ''' Reads until the CgPoints end tag, which an empty CgPoints element does not have. A nested
+    ''' CgPoints is read recursively and consumes its own end tag, so the outer group does not stop early.
     ''' </summary>
     Public Sub ReadCgPointGroup(ByVal reader As XmlReader, ByRef log As ImportLog)
         m_Name = reader.GetAttribute("name", "")
@@ -103,6 +103,7 @@ Public Class CgPointGroup
         m_ZoneNumber = reader.GetAttribute("zoneNumber", "")
         m_DTMAttribute = Helper.GetDTMAttributeType(reader.GetAttribute("DTMAttribute", ""))
 
+        If reader.IsEmptyElement Then Exit Sub
         While reader.Read
             If reader.NodeType = XmlNodeType.Element Then
                 Select Case reader.Name
