@@ -90,6 +90,13 @@ Public Class GraphJobTests
             Assert.Equal(10000.0, y, 3)
             Bmp = CType(Pic(LogY).BackgroundImage, Bitmap)
             Assert.True(Dark(Bmp.GetPixel(LogY.SavedPlotRectangle.Left - 2, Px(LogY, 0, 100).Y)))
+            ' With the first curve deleted, the second one's legend row moves up into the first row.
+            Dim Col As Integer = Lin.SavedLegendRectangle.X + Lin.BorderPixelsWithText + Lin.SpacePixels + 1
+            Dim Row = Function(c As Color) Enumerable.Range(0, 300).First(Function(r) CType(Pic(Lin).BackgroundImage, Bitmap).GetPixel(Col, r).ToArgb = c.ToArgb)
+            Dim FirstRow As Integer = Row(Lin.PlotFunction(0).LineColor)
+            Lin.PlotFunction(0).Alive = False
+            Lin.DrawNow(True)
+            Assert.Equal(FirstRow, Row(Lin.PlotFunction(1).LineColor))
             ' A resized picture box gets a background of its new size.
             Pic(Lin).Width = 300
             Assert.Equal(300, Pic(Lin).BackgroundImage.Width)
@@ -231,6 +238,8 @@ Public Class GraphJobTests
         Dim XmlFile As String = IO.Path.GetTempFileName()
         Dim Writers As New List(Of Object) From {New cBinaryStream.cWriter(), New cXMLStream.cWriter(XmlFile)}
         For Each W As cStream.cWriter In Writers
+            ' For each stream, a fresh copy of the curve, snapped to, and the first one deleted.
+            G.AddPlotFunction(n) : G.PlotFunction(n).SetPoints({1.0, 2.0, 3.0}, {10.0, 100.0, 1000.0}) : G.PlotFunction(0).Alive = False : G.SnapFunction = n
             G.Write(W)
             Dim R As cStream.cReader
             If TypeOf W Is cBinaryStream.cWriter Then
@@ -250,6 +259,9 @@ Public Class GraphJobTests
             Assert.Equal("Note1", L.Annotation(0).Text)
             Assert.Equal(1, L.Annotation.Count)
             Assert.Equal(0, L.Annotation(0).BackColor.A)
+            ' The deleted function stays away too, and the snap stays on the live copy.
+            Assert.Equal(1, L.PlotFunction.Count)
+            Assert.Equal(0, L.SnapFunction)
             ' The loaded children point back at their containers, as the grid's editors need.
             Assert.Same(L, L.PlotFunction.Container)
             Assert.Same(L.PlotFunction(0), L.PlotFunction(0).PlotPoints.Container)

@@ -119,6 +119,10 @@ Partial Public Class cGraph
 			.Write("m_Legend", m_Legend)
 			.Write("m_XAxis", m_XAxis)
 			.Write("m_YAxis", m_YAxis)
+			' The collection drops deleted functions as it writes, so the snap index moves up past those before it.
+			For I As Integer = 1 To m_SnapFunction
+				If Not m_PlotFunction.Item(I - 1).Alive Then m_SnapFunction -= 1
+			Next
 			.Write("m_PlotFunction", m_PlotFunction)
 			.Write("m_Border", m_Border)
 			.Write("m_PlotBorder", m_PlotBorder)
@@ -250,7 +254,7 @@ Partial Public Class cGraph
 
 		Dim SF As New StringFormat
 		Dim StartX, xGridSpacing As Double
-		Dim I, xNumDataPoints, yNumDataPoints As Integer
+		Dim I, xNumDataPoints, yNumDataPoints, LegendRows As Integer
 		Dim StartY, yGridSpacing As Double
 		Dim s_DummyRec, FullRectangle, PlotRectangle, LegendRectangle, TitleRect, XAxisLabelRect, XAxisDataRect, YAxisLabelRect, YAxisDataRect, XAxisSecondaryLabelRect, XAxisSecondaryDataRect, YAxisSecondaryLabelRect, YAxisSecondaryDataRect, XAxisExponentRect, YAxisExponentRect As Rectangle
 		Dim MaxMinStartX, MaxMinEndX, MaxMinStartY, MaxMinEndY As Double
@@ -506,8 +510,8 @@ Partial Public Class cGraph
 					For I = 0 To PlotFunction.Count - 1
 						' Only draw if plot function is 'alive'
 						If PlotFunction.Item(I).Alive = True Then
-							' Move down for second and subsequent lines
-							If I > 0 Then
+							' Move down for second and subsequent rows drawn
+							If LegendRows > 0 Then
 								' The row step is rounded to whole pixels on every row. For
 								' example, a step of 16.4 moves each row by 16.
 								LeftXForMaxMin += CType(LegendSpaceBetweenLines, Integer)   ' correct the line spacing for the glyph
@@ -521,6 +525,7 @@ Partial Public Class cGraph
 								' left end.
 								DrawMarker(g, CInt(LegendTextLeftX + LegendGlyphCount / 2), LeftXForMaxMin, PlotFunction.Item(I).MarkerShape, PlotFunction.Item(I).GetPen.Color)
 							End If
+							LegendRows += 1
 						End If
 					Next
 				End If

@@ -534,6 +534,9 @@ Partial Public Class cGraphPlotFunctionCollection
     With stream
       .WriteStart(Me.GetType.ToString)
       .Write("s_ClassVersion", s_ClassVersion)
+      ' Deleted functions are dropped first, as Read would bring them back alive.
+      Dim lPointers() As Int32 = Nothing
+      Clean(lPointers)
       MyBase.Write(stream)
       .WriteEnd()
     End With
