@@ -220,9 +220,12 @@ Public Class ExchangeTests
         model.FrameObj.AddByPoint(top, bottom, col, "C12x12") ' drawn from the top down
         model.FrameObj.SetReleases(col, {False, False, False, False, False, True}, New Boolean(5) {}, New Double(5) {}, New Double(5) {})
         model.FrameObj.SetEndLengthOffset(col, False, 1, 0, 0)
+        ' its axes: 1 = (0,0,-1), 2 = (c,-s,0), 3 = (-s,-c,0) at beta 30
+        model.FrameObj.SetLocalAxes(col, 30)
+        model.FrameObj.SetInsertionPoint(col, 1, False, True, {0, 0.2, 0.3}, {0, 0.2, 0.3}, "Local")
         model.LoadPatterns.Add("LIVE", eLoadPatternType.LTYPE_LIVE)
-        model.FrameObj.SetLoadPoint(col, "LIVE", 1, 4, 0.25, 3)
-        model.FrameObj.SetLoadDistributed(col, "LIVE", 1, 4, 0, 0.25, 1, 2)
+        model.FrameObj.SetLoadPoint(col, "LIVE", 1, 1, 0.25, 3)
+        model.FrameObj.SetLoadDistributed(col, "LIVE", 1, 3, 0, 0.25, 1, 2)
 
         cRvtLevel.sapLevels.Clear() : cRvtLevel.sapCutoffLevels.Clear()
         cRvtLevel.userLevelCutoffs = New SortedDictionary(Of Double, Double) From {{6, 0}, {12, 12}}
@@ -241,6 +244,13 @@ Public Class ExchangeTests
         Assert.Equal({12.0, 11.0}, {line.RigidLinkJ.z1, line.RigidLinkJ.z2}) ' the top end's offset
         Assert.Equal(9.0, f.RevitPointLoads(1).Z, 9)
         Assert.Equal({12.0, 9.0}, {f.RevitLineLoads(1).zi, f.RevitLineLoads(1).zj})
+        ' loads, offsets, insertion side and axis 2 as the frame's own axes give them
+        Dim c As Double = Math.Sqrt(3) / 2, s As Double = 0.5
+        Assert.Equal(-3.0, f.RevitPointLoads(1).Fz, 9)
+        Near(Pt(-s, -c, 0), Pt(f.RevitLineLoads(1).Fxi, f.RevitLineLoads(1).Fyi, f.RevitLineLoads(1).Fzi))
+        Near(Pt(0.2 * c - 0.3 * s, -0.2 * s - 0.3 * c, 0), Pt(line.RigidLinkI.x2, line.RigidLinkI.y2, line.RigidLinkI.z2))
+        Assert.Equal(3, line.AutoSections(0).parameters(1).LValue) ' cardinal point 1 seen from the other end
+        Assert.Equal(Math.PI / 2 - Math.PI / 6, line.orientationAngle, 9) ' a column's axis 2 = (c,-s,0)
     End Sub
 
     ' ---- the rules the jobs rest on ----

@@ -203,14 +203,15 @@ Friend Structure cRvtLine
                 Dim offset() As Double = offset2
                 offset2 = offset1
                 offset1 = offset
+                If cp < 10 Then cp += 2 - 2 * ((cp - 1) Mod 3) ' axis 3 turns over: 1<->3, 4<->6, 7<->9
             End If
             Dim vec1I As New Vector3D(offset1(0), offset1(1), offset1(2))
             Dim vec1J As New Vector3D(offset2(0), offset2(1), offset2(2))
             ' Local offsets are turned into global ones using the member axes. Multiplying a
             ' Vector3D ignores the origin row, so only the rotation applies. A local offset
-            ' (0,1,0) becomes axis 2.
+            ' (0,1,0) becomes axis 2. A swapped frame's axis 1 runs from pt2 to pt1.
             If Not String.IsNullOrEmpty(csys) AndAlso String.Compare(csys, "Local", True) = 0 Then
-                Dim matrix As Matrix3D = MakeMatrix3D(pt1, oV, ComputeAxis2(oV, beta))
+                Dim matrix As Matrix3D = MakeMatrix3D(pt1, If(swapped, -oV, oV), ComputeAxis2(oV, beta))
                 vec1I *= matrix
                 vec1J *= matrix
             End If
@@ -330,7 +331,8 @@ Friend Structure cRvtLine
     ''' <summary>
     ''' Reads both end points and the beta angle in radians. Returns False only when point names or
     ''' coordinates cannot be read, and each such failure leaves an export warning. swapped tells
-    ''' whether pt1 is SAP2000's J end.
+    ''' whether pt1 is SAP2000's J end; beta is then that of the frame run from pt1 to pt2, whose
+    ''' axis 2 is the same and whose axes 1 and 3 are reversed.
     ''' </summary>
     Public Shared Function GetSAPFrameObjectCoords(ByVal model As cSapModel, ByVal name As String, _
                                                      ByRef pt1 As Point3D, ByRef pt2 As Point3D, ByRef beta As Double, _
@@ -368,8 +370,9 @@ Friend Structure cRvtLine
         Ret = model.FrameObj.GetLocalAxes(name, beta, bAdvanceAxes)
         ' A failure here only adds a warning; the method still returns True with beta as it stood.
         If Ret <> 0 Then cEXRFile.AddExportWarning("Unable to get Frame object local axes", name, pt1, pt2)
-        ' SAP2000 reports beta in degrees, and everything here works in radians.
-        beta *= (Math.PI / 180)
+        ' SAP2000 reports beta in degrees, and everything here works in radians. Run from pt1 to
+        ' pt2, a swapped frame keeps its axis 2 with the opposite beta.
+        beta *= If(swapped, -Math.PI, Math.PI) / 180
         ' With advanced local axes, the simple beta is discarded and recomputed from the actual
         ' axes. Column 0 of TMatrix is local axis 1 and column 1 is local axis 2, both in global
         ' coordinates.
@@ -384,7 +387,7 @@ Friend Structure cRvtLine
             If isSapColumn(axis1) Then
                 beta = ComputeColumnOrientation(axis2)
             Else
-                beta = ComputeNonColumnOrientation(axis1, axis2)
+                beta = ComputeNonColumnOrientation(If(swapped, -axis1, axis1), axis2)
             End If
 
         End If

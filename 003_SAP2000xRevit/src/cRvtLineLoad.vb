@@ -285,8 +285,11 @@ Friend Structure cRvtLineLoad
                 cEXRFile.AddExportWarning("Omitted Frame object distributed load because load pattern " & myLcName & " is undefined", frameName, myiCoord, myjCoord)
                 Continue For
             End If
-            Dim myValue1 As Double = myVal1(i)
-            Dim myValue2 As Double = myVal2(i)
+            ' A swapped frame's local directions 1 and 3 point against those of the frame run from
+            ' myiCoord to myjCoord.
+            Dim mySign As Double = If(mySwapped AndAlso (myDirections(i) = 1 OrElse myDirections(i) = 3), -1.0, 1.0)
+            Dim myValue1 As Double = mySign * myVal1(i)
+            Dim myValue2 As Double = mySign * myVal2(i)
             Dim myRelDist1Val As Double = If(mySwapped, 1 - myRelDist1(i), myRelDist1(i))
             Dim myRelDist2Val As Double = If(mySwapped, 1 - myRelDist2(i), myRelDist2(i))
             Dim myDirection As Integer = myDirections(i)
