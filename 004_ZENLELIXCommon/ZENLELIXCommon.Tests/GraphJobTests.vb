@@ -269,6 +269,16 @@ Public Class GraphJobTests
             Assert.Same(L.YAxis.SecondaryAxis, L.YAxis.SecondaryAxis.AxisData.Container)
         Next
         IO.File.Delete(XmlFile)
+        ' The snapped curve deleted: the loaded snap stays inside the list.
+        G.AddPlotFunction(n) : G.SnapFunction = n : G.PlotFunction(n).Alive = False
+        Dim B As New cBinaryStream.cWriter()
+        G.Write(B)
+        Dim L2 As New cGraph
+        L2.Read(New cBinaryStream.cReader(B.Data))
+        Assert.Equal({1, 0}, {L2.PlotFunction.Count, L2.SnapFunction})
+        ' A cleared collection writes.
+        G.AddPlotFunction(n) : G.SnapFunction = n : G.PlotFunction.Clear()
+        G.Write(New cBinaryStream.cWriter())
     End Sub
 
     <Fact>

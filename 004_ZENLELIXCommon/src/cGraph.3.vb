@@ -119,7 +119,9 @@ Partial Public Class cGraph
 			.Write("m_Legend", m_Legend)
 			.Write("m_XAxis", m_XAxis)
 			.Write("m_YAxis", m_YAxis)
-			' The collection drops deleted functions as it writes, so the snap index moves up past those before it.
+			' The collection drops deleted functions as it writes, so the snap index goes onto a live function
+			' and then moves up past the deleted ones before it.
+			CheckSnapFunction()
 			For I As Integer = 1 To m_SnapFunction
 				If Not m_PlotFunction.Item(I - 1).Alive Then m_SnapFunction -= 1
 			Next
