@@ -226,6 +226,15 @@ Public Class ExchangeTests
         model.LoadPatterns.Add("LIVE", eLoadPatternType.LTYPE_LIVE)
         model.FrameObj.SetLoadPoint(col, "LIVE", 1, 1, 0.25, 3)
         model.FrameObj.SetLoadDistributed(col, "LIVE", 1, 3, 0, 0.25, 1, 2)
+        model.FrameObj.SetLoadDistributed(col, "LIVE", 2, 3, 0, 0.25, 1, 2, "Global", True, False) ' a moment after the force
+        ' a cable drawn from the top down, its axis 1 = (0,-0.6,-0.8), with a Local Dir 1 load of 1
+        Dim cTop As String = "", cBottom As String = "", cable As String = ""
+        model.PointObj.AddCartesian(30, 3, 4, cTop) : model.PointObj.AddCartesian(30, 0, 0, cBottom)
+        model.CableObj.AddByPoint(cTop, cBottom, cable)
+        Dim file As String = Path.GetTempFileName()
+        model.File.Save(file)
+        IO.File.AppendAllText(file, String.Join(vbTab, "LineLoadRec", "Name=" & cable, "Kind=Cable", "Pat=LIVE", "Dist=True", "Dir=1", "CSys=Local", "V1=1") & vbLf)
+        model.File.OpenFile(file) : IO.File.Delete(file)
 
         cRvtLevel.sapLevels.Clear() : cRvtLevel.sapCutoffLevels.Clear()
         cRvtLevel.userLevelCutoffs = New SortedDictionary(Of Double, Double) From {{6, 0}, {12, 12}}
@@ -236,7 +245,7 @@ Public Class ExchangeTests
         cRvtLine.ExportSAPFrameObjects(model, f, Box)
         cRvtLoadCase.ExportSAPLoadPatterns(model, f)
         cRvtPointLoad.ExportSAPPointLoads(model, f, Box, cRvtPointLoad.CountSAPPointPointLoads(model), cRvtPointLoad.CountSAPFramePointLoads(model))
-        cRvtLineLoad.ExportSAPFrameAndCableLineLoads(model, f, Box, cRvtLineLoad.CountSAPFrameLineLoads(model))
+        cRvtLineLoad.ExportSAPFrameAndCableLineLoads(model, f, Box, cRvtLineLoad.CountSAPFrameLineLoads(model) + cRvtLineLoad.CountSAPCableLineLoads(model))
 
         Dim line As cRvtLine = f.RevitLines(1)
         Assert.Equal({0.0, 12.0}, {line.z1, line.z2})
@@ -248,6 +257,9 @@ Public Class ExchangeTests
         Dim c As Double = Math.Sqrt(3) / 2, s As Double = 0.5
         Assert.Equal(-3.0, f.RevitPointLoads(1).Fz, 9)
         Near(Pt(-s, -c, 0), Pt(f.RevitLineLoads(1).Fxi, f.RevitLineLoads(1).Fyi, f.RevitLineLoads(1).Fzi))
+        Near(Pt(-s, -c, 0), Pt(f.RevitLineLoads(2).Mxi, f.RevitLineLoads(2).Myi, f.RevitLineLoads(2).Mzi))
+        Near(Pt(0, 0, 0), Pt(f.RevitLineLoads(2).Fxi, f.RevitLineLoads(2).Fyi, f.RevitLineLoads(2).Fzi))
+        Near(Pt(0, -0.6, -0.8), Pt(f.RevitLineLoads(3).Fxj, f.RevitLineLoads(3).Fyj, f.RevitLineLoads(3).Fzj))
         Near(Pt(0.2 * c - 0.3 * s, -0.2 * s - 0.3 * c, 0), Pt(line.RigidLinkI.x2, line.RigidLinkI.y2, line.RigidLinkI.z2))
         Assert.Equal(3, line.AutoSections(0).parameters(1).LValue) ' cardinal point 1 seen from the other end
         Assert.Equal(Math.PI / 2 - Math.PI / 6, line.orientationAngle, 9) ' a column's axis 2 = (c,-s,0)

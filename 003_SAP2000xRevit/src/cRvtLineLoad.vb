@@ -299,7 +299,7 @@ Friend Structure cRvtLineLoad
 
             ' True for every load type other than 2.
             Dim myBooleanFor13LoadType As Boolean = (myLoadType <> 2)
-            Dim myVector3D1, myVector3D2, m1, m2 As Vector3D
+            Dim myVector3D1 As New Vector3D(0, 0, 0), myVector3D2 As New Vector3D(0, 0, 0), m1 As New Vector3D(0, 0, 0), m2 As New Vector3D(0, 0, 0)
             ' Or does not short-circuit, so both end vectors are computed even when the first call
             ' fails.
             If Not cRvtLine.SetLoadMagnitude(myValue1, myBooleanFor13LoadType, _
@@ -349,7 +349,8 @@ Friend Structure cRvtLineLoad
         Dim ans As Integer = 0
 
         Dim myStart, myEnd As Point3D
-        If Not cSxRCable.GetSAPCableObjectCoords(model, cableName, myStart, myEnd) Then
+        Dim mySwapped As Boolean
+        If Not cSxRCable.GetSAPCableObjectCoords(model, cableName, myStart, myEnd, mySwapped) Then
             cEXRFile.AddExportWarning("Unable to retrieve Cable Element coordinates and omitting its distributed loads", cableName, Nothing, Nothing)
             Return 0
         End If
@@ -407,11 +408,12 @@ Friend Structure cRvtLineLoad
                 Continue For
             End If
 
-            ' One value per load, applied along the whole cable.
-            d = myValues(i)
+            ' One value per load, applied along the whole cable. As for frames, a swapped cable's
+            ' local directions 1 and 3 point against those of the cable run from myStart to myEnd.
             myLoadDirection = myDirections(i)
+            d = If(mySwapped AndAlso (myLoadDirection = 1 OrElse myLoadDirection = 3), -myValues(i), myValues(i))
             myLoadType = myLoadTypes(i)
-            Dim myPointVector, m1 As Vector3D
+            Dim myPointVector As New Vector3D(0, 0, 0), m1 As New Vector3D(0, 0, 0)
             If Not cRvtLine.SetLoadMagnitude(d, (myLoadType <> 2), _
                                              myLoadDirection, _
                                              myStart, myDirection, 0, _

@@ -190,7 +190,7 @@ Friend Class cSxRCable
 	''' <summary>
 	''' Adds a warning and returns False at the first API call that fails.
 	''' </summary>
-	Public Shared Function GetSAPCableObjectCoords(model As cSapModel, name As String, ByRef pt1 As Media3D.Point3D, ByRef pt2 As Media3D.Point3D) As Boolean
+	Public Shared Function GetSAPCableObjectCoords(model As cSapModel, name As String, ByRef pt1 As Media3D.Point3D, ByRef pt2 As Media3D.Point3D, Optional ByRef swapped As Boolean = False) As Boolean
 		Dim p1Name As String = Nothing
 		Dim p2Name As String = Nothing
 		Dim r As Integer = model.CableObj.GetPoints(name, p1Name, p2Name)
@@ -209,7 +209,8 @@ Friend Class cSxRCable
 			Return False
 		End If
 		' On success pt1 is always the lower end. Equal elevations keep the API's order.
-		If pt2.Z < pt1.Z Then
+		swapped = pt2.Z < pt1.Z
+		If swapped Then
 			Dim mid As Media3D.Point3D
 			mid = pt2
 			pt2 = pt1
