@@ -97,12 +97,12 @@ Public Class ConstraintDefTypeBridgeForce : Inherits ConstraintDefinitionBase
         Dim FirstIteration As Boolean = True
         Dim intIndex As Integer = -1
 
-        ' FirstIteration is never cleared here, so every row passes the test and the last row's
-        ' index is kept.
+        ' The first row is taken, and a row with step number zero replaces it.
         For stepN As Integer = 0 To StepNum.Length - 1
             If FirstIteration = True Or StepNum(stepN) = 0 Then
                 intIndex = stepN
             End If
+            FirstIteration = False
         Next
 
         If intIndex >= 0 Then
