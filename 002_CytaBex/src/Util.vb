@@ -387,17 +387,15 @@ Public Class Util
 
             If vect.Length > 0 Then
                 For i = 0 To vect.Length - 1
-                    ' NaN fails the >= 0 test and takes the negative branch. Its three-character
-                    ' text is too short for Remove(7, 1), so an ArgumentOutOfRangeException
-                    ' results.
+                    ' NaN fails the >= 0 test and takes the negative branch, where it prints as
+                    ' NaN.
                     If vect(i) >= 0 Then
                         writer.WriteLine(String.Format("{0:e}", vect(i)) + " " + labelVect(i))
                     Else
                         ' "{0:e}" always gives six mantissa decimals, so a negative value is one
-                        ' character wider than a non-negative one. Removing index 7 restores the
-                        ' width: -1.234560e+003 (14 chars) prints as -1.23450e+003 (13 chars),
-                        ' which drops the fifth decimal digit.
-                        writer.WriteLine((String.Format("{0:e}", vect(i))).Remove(7, 1) + " " + labelVect(i))
+                        ' character wider than a non-negative one. Five decimals restore the
+                        ' width: -1234.56 prints as -1.23456e+003 (13 chars).
+                        writer.WriteLine(String.Format("{0:e5}", vect(i)) + " " + labelVect(i))
                     End If
                 Next
             Else
@@ -419,15 +417,14 @@ Public Class Util
         If matrix.Length > 0 Then
             For i = 0 To matrix.GetLength(0) - 1
                 For j = 0 To matrix.GetLength(1) - 1
-                    ' Negative entries lose the character at index 7 so that every entry has the
-                    ' same width and the columns line up. NaN also takes that branch and makes
-                    ' Remove throw.
+                    ' Negative entries are printed with one decimal fewer so that every entry has
+                    ' the same width and the columns line up. NaN also takes that branch.
                     If matrix(i, j) >= 0 Then
                         'This is a hack to format the numner the way I want it. Maxima this
                         writer.Write(String.Format("{0:e}", matrix(i, j)))
                     Else
                         'This is a hack to format the numner the way I want it. Maxima this
-                        writer.Write((String.Format("{0:e}", matrix(i, j))).Remove(7, 1))
+                        writer.Write(String.Format("{0:e5}", matrix(i, j)))
                     End If
                     ' Every entry, including the last in a row, is followed by a space, so each
                     ' row ends with one trailing space.
@@ -498,14 +495,14 @@ Public Class Util
         If matrix.Length > 0 Then
             For i = 0 To matrix.GetLength(0) - 1
                 For j = 0 To matrix.GetLength(1) - 1
-                    ' Same width rule as PrintMatrix: negative entries lose index 7, and NaN makes
-                    ' Remove throw.
+                    ' Same width rule as PrintMatrix: negative entries get one decimal fewer, and
+                    ' NaN also takes that branch.
                     If matrix(i, j) >= 0 Then
                         'This is a hack to format the numner the way I want it. Maxima this
                         Console.Write(String.Format("{0:e}", matrix(i, j)))
                     Else
                         'This is a hack to format the numner the way I want it. Maxima this
-                        Console.Write((String.Format("{0:e}", matrix(i, j))).Remove(7, 1))
+                        Console.Write(String.Format("{0:e5}", matrix(i, j)))
                     End If
                     Console.Write(" ")
                 Next j
