@@ -116,7 +116,7 @@ Public Class ExportForm
     End Sub
     Private Sub SaveAsButton_Click(ByVal sender As System.Object, ByVal e As System.EventArgs) Handles SaveAsButton.Click
         Dim dialog As New SaveFileDialog
-        dialog.OverwritePrompt = (dialog.FileName = mExrFilePath)
+        dialog.OverwritePrompt = True
         dialog.Filter = "EXR files (*.exr)|*.exr|All files (*.*)|*.*"
         dialog.RestoreDirectory = True
         If dialog.ShowDialog = DialogResult.OK Then
@@ -543,9 +543,11 @@ Public Class ExportForm
         ' Handle the CheckedChanged if the HeaderText CheckBox is clicked
         'Set CreateLevelColumn
         Dim iLevel As Integer
-        For iLevel = 0 To mLevels.Count - 1
-            mLevels(iLevel).isOn = mHeaderCheckBox.Checked
-        Next iLevel
+        If mLevels IsNot Nothing Then
+            For iLevel = 0 To mLevels.Count - 1
+                mLevels(iLevel).isOn = mHeaderCheckBox.Checked
+            Next iLevel
+        End If
 
         If mHeaderCheckBox.Checked Then
             SetupLevelsDataGridView()
@@ -819,9 +821,11 @@ Public Class ExportForm
             filehandle = FreeFile()
             FileOpen(filehandle, mExrFilePath, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockWrite)
 
-            rvtFile.Save(filehandle, Me.LevelCutoffsCheckBox.Checked, SaveProgressBar)
-
-            FileClose(filehandle)
+            Try
+                rvtFile.Save(filehandle, Me.LevelCutoffsCheckBox.Checked, SaveProgressBar)
+            Finally
+                FileClose(filehandle)
+            End Try
             Application.UseWaitCursor = False
 
             ' tell the user that all went well
@@ -978,7 +982,7 @@ Public Class ExportForm
 
         ' second translate SAP2000 cable objects into Revit line objects
         If SAPCablesCheckBox.Checked Then
-            Call cSxRCable.ExportSAPCableObjects(model, exrFile, SAPLineObjectsCheckBox)
+            Call cSxRCable.ExportSAPCableObjects(model, exrFile, SAPCablesCheckBox)
         End If
 
         ' Trims both arrays to indices 0 to NumberRevitLines when fewer lines were exported than
