@@ -48,13 +48,15 @@ Public Class ExrSAPExchange
 
         'create and save model
         ret = mSapModel.File.NewBlank()
-        mSapModel.File.Save(filename)
+        If (ret = 0) Then
+            ret = mSapModel.File.Save(filename)
+        End If
 
 
         If (Not ret = 0) Then
-            Return True
-        Else
             Return False
+        Else
+            Return True
         End If
     End Function
 

@@ -502,7 +502,9 @@ Public Class ImportForm
 
         Try
             ' create the model and form file
-            mSapExchange.CreateModel(newFileNameAndPath, mDataBaseUnits)
+            If Not mSapExchange.CreateModel(newFileNameAndPath, mDataBaseUnits) Then
+                Throw New System.Exception("unable to create or save " + newFileNameAndPath)
+            End If
 
         Catch ex As Exception
             Application.UseWaitCursor = False
