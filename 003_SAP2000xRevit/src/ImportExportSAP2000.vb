@@ -19,6 +19,7 @@ Public Class ImportExportSAP2000
         ' Set before ShowDialog, so the model is already in place when the form opens.
         f.mSapExchange.mSapModel = model
         f.ShowDialog()
+        f.Dispose()
         ' Always returns True, whatever the dialog result; ShowDialog blocks until the form
         ' closes.
         Return True
@@ -28,6 +29,7 @@ Public Class ImportExportSAP2000
         Dim f As New ExportForm
         f.mSapExchange.mSapModel = model
         f.ShowDialog()
+        f.Dispose()
         Return True
     End Function
 
