@@ -178,11 +178,19 @@ Public Class ImportForm
         ' Open the file to read from
         ExXFileHandle = FreeFile()
         ' LockWrite lets other processes read the file but not write it while it is open.
-        FileOpen(ExXFileHandle, fileToOpen, OpenMode.Binary, OpenAccess.ReadWrite, OpenShare.LockWrite)
+        FileOpen(ExXFileHandle, fileToOpen, OpenMode.Binary, OpenAccess.Read, OpenShare.LockWrite)
 
         ' Read the file content, display progress
-        If Not mExrFile.Read(ExXFileHandle, ReadExrProgressBar) Then
+        Dim readOk As Boolean
+        Try
+            readOk = mExrFile.Read(ExXFileHandle, ReadExrProgressBar)
+        Catch
+            FileClose(ExXFileHandle)
+            Throw
+        End Try
+        If Not readOk Then
             MsgBox("File cannot be read.", MsgBoxStyle.Exclamation, Nothing)
+            FileClose(ExXFileHandle)
             mExrFileInitialized = False
             Return (False)
         End If
@@ -218,6 +226,7 @@ Public Class ImportForm
             Application.UseWaitCursor = False
             MessageBox.Show("Unable to start SAP2000 or initialize new model due to " + ex.Message)
             Me.Close()
+            Return (False)
         End Try
 
         ' First look for the unrecognized profiles in the sections file
@@ -509,6 +518,8 @@ Public Class ImportForm
         Catch ex As Exception
             Application.UseWaitCursor = False
             MessageBox.Show("Unable to start SAP2000 or initialize new model due to " + ex.Message)
+            cmdOK.Enabled = True
+            Return (False)
         End Try
 
         Application.UseWaitCursor = True
@@ -527,6 +538,7 @@ Public Class ImportForm
             mSapExchange.mSapModel.File.Save("")
             ' Can write the exr file once we are finished with updating the mapping
             cExrMapFile.WriteExrMapFile(mExrFilePath)
+            status = True
             Application.UseWaitCursor = False
         Catch ex As Exception
             Application.UseWaitCursor = False
