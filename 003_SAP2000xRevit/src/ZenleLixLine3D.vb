@@ -131,9 +131,8 @@ Friend Structure ZenleLixLine3D
     ''' <returns>True if the line has a common plane with another line</returns>
     ''' <remarks></remarks>
     Public Function IsCoplanarWith(ByVal otherLine As ZenleLixLine3D, ByVal tol As Double) As Boolean
-        ' Parallel lines return True only when they are not colinear, so colinear lines return
-        ' False.
-        If IsParallelTo(otherLine) Then Return Not IsColinearWith(otherLine, tol)
+        ' Parallel lines, colinear ones included, always share a plane, so they return True.
+        If IsParallelTo(otherLine) Then Return True
 
         '- Gets the normal axis between the two lines
         Dim p As Vector3D = Vector3D.CrossProduct(mDirection, otherLine.mDirection)
