@@ -10,7 +10,7 @@ Friend Class cExrMapFile
 
         Dim linePos As Integer
         Dim line As String
-        Dim sr As System.IO.StreamReader = New System.IO.StreamReader(mapFileName)
+        Using sr As System.IO.StreamReader = New System.IO.StreamReader(mapFileName)
         'Read in version number
         line = SearchForKeyWordInFile(sr, "Version = ")
         If line Is Nothing Then
@@ -22,7 +22,7 @@ Friend Class cExrMapFile
             ' The offset 10 is the length of "Version = ", so the rest of the line is taken as the
             ' number.
             Dim sVersion As String = line.Substring(linePos + 10)
-            dVersion = Double.Parse(sVersion)
+            dVersion = Double.Parse(sVersion, System.Globalization.CultureInfo.InvariantCulture)
         Catch ex As Exception
 
         End Try
@@ -47,6 +47,7 @@ Friend Class cExrMapFile
             End Select
         End While
         sr.Close()
+        End Using
         Return
     End Sub
 
