@@ -175,7 +175,8 @@ Friend Structure cRvtLevel
         End If
 
         'get intermediate levels
-        Dim lL As List(Of Double) = GetIntermediateLevelElevations(pt1.Z, pt2.Z)
+        Dim lL As List(Of Double) = GetIntermediateLevelElevations(Math.Min(pt1.Z, pt2.Z), Math.Max(pt1.Z, pt2.Z))
+        If deltaZ < 0 Then lL.Reverse()
 
         Dim zPrev As Double = pt1.Z
         Dim ptPrev As Point3D = pt1
