@@ -447,6 +447,7 @@ Friend Structure cRvtLineLoad
 
     Private Shared Sub WarnSAPCableGravityLoads(ByVal model As SAP2000v16.cSapModel, ByVal cableName As String, ByVal f As cEXRFile)
         Dim myStart, myEnd As Point3D
+        If Not cSxRCable.GetSAPCableObjectCoords(model, cableName, myStart, myEnd) Then Exit Sub
         If Point3DCompare.SharedCompare(myStart, myEnd, -1) = 0 Then Exit Sub
         Dim mySAPNumberLoads As Integer = 0
         Dim myCableNames() As String = Nothing
@@ -459,7 +460,7 @@ Friend Structure cRvtLineLoad
                                 model.CableObj.GetLoadGravity(cableName, mySAPNumberLoads, _
                                                                 myCableNames, myLoadPatterns, myCoordinateSyses, _
                                                                 myValues1, myValues2, myValues3)
-        If myError = 0 AndAlso mySAPNumberLoads <> 0 AndAlso myError <> 0 Then
+        If myError = 0 AndAlso mySAPNumberLoads <> 0 Then
             cEXRFile.AddExportWarning("Omitted Cable Element gravity loads", cableName, myStart, myEnd)
         End If
 
@@ -504,7 +505,7 @@ Friend Structure cRvtLineLoad
 
             ' At most one later interval that now overlaps is absorbed per call, and the method
             ' exits right after changing the dictionary.
-            If myX > xq And myX < x + l + PointCoordCompare.mergeTolerance Then
+            If myX > xq And myX < xq + l + PointCoordCompare.mergeTolerance Then
                 importedLengths(xq) = myX + myL - xq
                 importedLengths.Remove(myX)
                 Exit Sub
