@@ -257,6 +257,8 @@ Friend Structure cRvtLoadCase
                     cEXRFile.AddWarning("Unable to rename DEAD load pattern in SAP2000 to " & Name, ID, Nothing, Nothing, Nothing)
                     Return
                 End If
+                ' The DEAD pattern has now been used, so later dead patterns are added as new ones.
+                containsCaseNamedDead = True
 
             Else
                 ' A category with no mapping arrives as OTHER. The warning records the loss,
