@@ -37,6 +37,7 @@ Friend Structure cRvtLoadCombo
         ' ExportSAPLoadCombos each replace the other's output.
         ReDim f.RevitLoadCombos(NumberNames)
         ReDim f.LoadComboObjectNo(NumberNames)
+        f.NumberRevitLoadCombos = 0
         f.RevitLoadCombos(0) = Nothing
         f.LoadComboObjectNo(0) = 0
 
@@ -61,6 +62,7 @@ Friend Structure cRvtLoadCombo
         If ncom = 0 Then Return
         ReDim f.RevitLoadCombos(ncom)
         ReDim f.LoadComboObjectNo(ncom)
+        f.NumberRevitLoadCombos = 0
         f.RevitLoadCombos(0) = Nothing
         f.LoadComboObjectNo(0) = 0
 
