@@ -442,7 +442,7 @@ Friend Structure cRvtMaterial
 
         Select Case mt
             Case eMatType.MATERIAL_NODESIGN
-                MaterialType = 2
+                MaterialType = 0
                 Return InitFromSAPIsotropicProperties(model)
             Case eMatType.MATERIAL_ALUMINUM
                 Return InitFromSAPAluminiumProperties(model)
@@ -474,7 +474,7 @@ Friend Structure cRvtMaterial
         If Not bRet Then Return False
 
 
-        Return False
+        Return True
     End Function
 
     Private Function InitFromSAPIsotropicProperties(ByVal model As cSapModel) As Boolean
