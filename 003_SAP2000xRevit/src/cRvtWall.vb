@@ -64,8 +64,9 @@ Friend Structure cRvtWall
             Dim g As New Guid
             Dim sapGuid As String = ""
             Dim ret As Integer = model.AreaObj.GetGUID(Name, sapGuid)
-            If Len(sapGuid) > 0 Then
+            If Len(sapGuid) = 0 Then
                 g = Guid.NewGuid()
+                sapGuid = g.ToString()
                 ret = model.AreaObj.SetGUID(Name, sapGuid)
                 If ret <> 0 Then
                     cEXRFile.AddExportWarning("Unable to set Shell object GUID", Name, PoArea.CenterOfMass, Nothing)
@@ -130,9 +131,11 @@ Friend Structure cRvtWall
             End If
 
             Dim mType As eMatType = eMatType.NoDesign
-            ' Init returns early when this number is -1, leaving the wall's fields at their
-            ' defaults.
             Dim matNo As Integer = cRvtMaterial.ProvideNo(model, materialName, f, mType)
+            If matNo = -1 Then
+                cEXRFile.AddExportWarning("Omitted Shell object with undefined material", Name, PoArea.CenterOfMass, Nothing)
+                Exit Try
+            End If
 
             '- Registers wall area object into the SAP2000 file
             rvtAreaObj = New cRvtWall
@@ -287,6 +290,7 @@ Friend Structure cRvtWall
                     Or topCurvePts.Count < 2 Or leftCurvePts.Count < 2 Then
                     cEXRFile.AddWarning("Unable to import " & topo & _
                         " with one single-point perimeter curve in SAP2000", ID, Nothing, Nothing, Nothing)
+                    Continue For
                 End If
 
                 '- Splits into several areas in the case of due x and y slope
