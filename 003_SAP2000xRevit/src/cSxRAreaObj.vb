@@ -304,6 +304,15 @@ Partial Friend Class cSxRArea
         Dim pts() As Point3D = GetSAPPoints(model, Name)
         Dim pl As ZENLELIXPolygon
 
+        If pts Is Nothing Then
+            horizontal = False
+            vertical = False
+            nearlyVertical = False
+            numberPoints = 0
+            centerOfMass = Nothing
+            Return False
+        End If
+
         numberPoints = pts.Length
         pl = New ZENLELIXPolygon(pts)
         centerOfMass = pl.CenterOfMass
