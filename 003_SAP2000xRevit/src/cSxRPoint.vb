@@ -31,7 +31,7 @@ Class cSxRPoint
 			Dim plist = mSAPPointNames.Keys
 			' First throws when no key matches; the Catch turns that into Nothing. This is a
 			' linear scan over all keys.
-			ptAnswer = plist.AsEnumerable.First(Function(current) Point3DCompare.SharedCompare(current, pt, -1) = 0)
+			ptAnswer = plist.AsEnumerable.First(Function(current) Point3DCompare.SharedCompare(current, pt, tol) = 0)
 			Return mSAPPointNames(ptAnswer)
 		Catch ex As exception
 			Return Nothing
