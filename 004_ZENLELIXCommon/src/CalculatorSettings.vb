@@ -111,11 +111,11 @@ Partial Public Class CalculatorSettings
         End If
         ' Rebinding happens only for a unit set that already has a Container, so one with none
         ' stays unowned. The copy path leaves a field Nothing when the source's was Nothing, so
-        ' these four lines expect every unit set to be present and would throw otherwise.
-        If (Me.m_SpecialCalculatorUnits.Container IsNot Nothing) Then Me.m_SpecialCalculatorUnits.Container = Me
-        If (Me.m_PreviousCalculatorUnits.Container IsNot Nothing) Then Me.m_PreviousCalculatorUnits.Container = Me
-        If (Me.m_CalculatorUnits.Container IsNot Nothing) Then Me.m_CalculatorUnits.Container = Me
-        If (Me.m_DBInteractiveColumnUnits.Container IsNot Nothing) Then Me.m_DBInteractiveColumnUnits.Container = Me
+        ' these four lines skip any unit set that is Nothing.
+        If (Me.m_SpecialCalculatorUnits IsNot Nothing AndAlso Me.m_SpecialCalculatorUnits.Container IsNot Nothing) Then Me.m_SpecialCalculatorUnits.Container = Me
+        If (Me.m_PreviousCalculatorUnits IsNot Nothing AndAlso Me.m_PreviousCalculatorUnits.Container IsNot Nothing) Then Me.m_PreviousCalculatorUnits.Container = Me
+        If (Me.m_CalculatorUnits IsNot Nothing AndAlso Me.m_CalculatorUnits.Container IsNot Nothing) Then Me.m_CalculatorUnits.Container = Me
+        If (Me.m_DBInteractiveColumnUnits IsNot Nothing AndAlso Me.m_DBInteractiveColumnUnits.Container IsNot Nothing) Then Me.m_DBInteractiveColumnUnits.Container = Me
     End Sub
 #End Region
 #Region " Properties "
