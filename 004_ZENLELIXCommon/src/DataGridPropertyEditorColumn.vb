@@ -183,6 +183,7 @@ Public Class DataGridPropertyEditorColumn
       ' ConcedeFocus).
       mPropertyEditor.Visible = True
       ' Added on every visible Edit. ConcedeFocus, Abort and Commit each remove it.
+      RemoveHandler mPropertyEditor.ValueChanged, AddressOf propertyEditorValueChanged
       AddHandler mPropertyEditor.ValueChanged, AddressOf propertyEditorValueChanged
     Else
       mPropertyEditor.Visible = False
@@ -228,10 +229,13 @@ Public Class DataGridPropertyEditorColumn
                                 ByVal rowNum As Integer, _
                                 ByVal alignToRight As Boolean)
     ' The table style's colours become the default cell brushes.
-    Paint(g, bounds, source, rowNum, _
-          New SolidBrush(Me.DataGridTableStyle.BackColor), _
-          New SolidBrush(Me.DataGridTableStyle.ForeColor), _
-          alignToRight)
+    Using backBr As New SolidBrush(Me.DataGridTableStyle.BackColor), _
+          foreBr As New SolidBrush(Me.DataGridTableStyle.ForeColor)
+      Paint(g, bounds, source, rowNum, _
+            backBr, _
+            foreBr, _
+            alignToRight)
+    End Using
 
   End Sub
 
@@ -257,7 +261,7 @@ Public Class DataGridPropertyEditorColumn
       Case HorizontalAlignment.Center
         format.Alignment = StringAlignment.Center
     End Select
-    format.FormatFlags = StringFormatFlags.NoWrap
+    format.FormatFlags = format.FormatFlags Or StringFormatFlags.NoWrap
 
     g.FillRectangle(backBrush, rect)
 
