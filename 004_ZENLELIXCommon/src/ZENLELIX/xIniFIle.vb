@@ -116,12 +116,12 @@ Friend Class xIniFIle
         ' Appending a backslash lets ExtractString return the text after the last one, which is
         ' the file name. The limit is 23 on a drive path and 24 on a "\\" path.
         If Len(Root) > 30 - (8 - CharPlace) Then  'Only file name is too long
-            ShortenFileName = Mid(FullName, 1, 3) & "...\" & Root
+            ShortenFileName = Mid(FullName, 1, 4 - CharPlace) & "...\" & Root
             Exit Function
         End If
 
         'Get beginning of file path
-        Shortfile = Mid(FullName, 1, 3)
+        Shortfile = Mid(FullName, 1, 4 - CharPlace)
 
         ' This is the first folder budget. In the example it is 30 - 11 - 7 = 12, so "Data" fits.
         PathLen = 30 - Len(Root) - (8 - CharPlace)
