@@ -352,7 +352,7 @@ Public Class cComboBoxDataBindingToList
       For i As Integer = 0 To m_cboBoxItemsUBound
         ' Values are compared by their ToString text, so 1 and "1" match. The current value must
         ' not be Nothing, because ToString on it throws and Initialize returns False.
-        If AvalablePropertyValue.ToString = m_cboBoxItemPropertyValue(i).ToString Then
+        If m_cboBoxItemPropertyValue(i) IsNot Nothing AndAlso AvalablePropertyValue.ToString = m_cboBoxItemPropertyValue(i).ToString Then
           DisplayItemToSelect = m_cboBoxDisplayItem(i)
           Exit For
         End If
