@@ -3,8 +3,8 @@ Option Explicit On
 
 ''' <summary>
 ''' A length, force and temperature unit triple, used for the database units, the units of each
-''' cDisplayUnit and the calculator's units. A new set holds inch, lb and F, the US set that
-''' cDisplayUnit.UpdateToDefaults also falls back to; Clear sets every unit to NotApplicable.
+''' cDisplayUnit and the calculator's units. A new set holds inch, lb and F, the US set; Clear
+''' sets every unit to NotApplicable.
 ''' </summary>
 Public Class cUnits
     Inherits cModelBase
