@@ -87,11 +87,11 @@ Partial Public Class cGraph
                 m_GraphCrossHairCollection = New cGraphCrossHairCollection
                 If PassedValue.m_GraphCrossHairCollection Is Nothing = False Then
                     If PassedValue.m_GraphCrossHairCollection.Count > 0 Then
-                        ' Only the first crosshair entry is carried over, and it is the same
-                        ' object the source holds. If the source has no crosshairs, this
+                        ' Only the first crosshair entry is carried over, as a separate copy of
+                        ' the object the source holds. If the source has no crosshairs, this
                         ' collection stays empty, and MouseCrossHairs, which reads entry 0, has
                         ' nothing to return.
-                        m_GraphCrossHairCollection.Add(PassedValue.m_GraphCrossHairCollection(0))
+                        m_GraphCrossHairCollection.Add(New cGraphCrossHairs(PassedValue.m_GraphCrossHairCollection(0)))
                     End If
                 End If
 
