@@ -181,7 +181,9 @@ Partial Public Class cGraph
 			' Create the background image
 			Me.DrawBackgroundBitmap()
 			' Create a copy of background image and assign to picturebox
+			Dim OldBackgroundImage As Image = m_PicBox.BackgroundImage
 			m_PicBox.BackgroundImage = CType(m_BackgroundBitmap.Clone, Image)
+			If OldBackgroundImage IsNot Nothing Then OldBackgroundImage.Dispose()
 		End If
 	End Sub
 
@@ -274,7 +276,9 @@ Partial Public Class cGraph
 		Else
 			' A new bitmap is made on every rebuild, sized to the picture box. A zero width or
 			' height makes the Bitmap constructor throw ArgumentException.
+			Dim OldBackground As Image = m_BackgroundBitmap
 			m_BackgroundBitmap = New Bitmap(m_PicBox.Width, m_PicBox.Height)
+			If OldBackground IsNot Nothing Then OldBackground.Dispose()
 			g = Graphics.FromImage(m_BackgroundBitmap)
 		End If
 
@@ -295,16 +299,22 @@ Partial Public Class cGraph
 			g.Clear(Color.White)
 
 			' Background image on which plot function and legends are drawn
-			g.FillRectangle(New SolidBrush(BackColor), FullRectangle)
+			Using MyBrush As New SolidBrush(BackColor)
+				g.FillRectangle(MyBrush, FullRectangle)
+			End Using
 			' This is filled after the full rectangle so the plot colour lies over the general
 			' back colour.
-			g.FillRectangle(New SolidBrush(BackColorPlot), PlotRectangle)
+			Using MyBrush As New SolidBrush(BackColorPlot)
+				g.FillRectangle(MyBrush, PlotRectangle)
+			End Using
 
 			' Background for legend
 			If Legend.Visible = True And Legend.IsOverlappingGraph = False Then
 				' An overlapping legend gets no fill of its own, so the plot area stays visible
 				' underneath.
-				g.FillRectangle(New SolidBrush(BackColorPlot), LegendRectangle)
+				Using MyBrush As New SolidBrush(BackColorPlot)
+					g.FillRectangle(MyBrush, LegendRectangle)
+				End Using
 			End If
 
 			' Add Title and Subtitle centered across the top with font (but use default text color)
@@ -314,7 +324,9 @@ Partial Public Class cGraph
 				' alignment first.
 				SF.Alignment = Title.Alignment
 				With Title
-					g.DrawString(.Text, .Font, New SolidBrush(.TextColor), CType(TitleRect, RectangleF), SF)
+					Using MyBrush As New SolidBrush(.TextColor)
+						g.DrawString(.Text, .Font, MyBrush, CType(TitleRect, RectangleF), SF)
+					End Using
 				End With
 			End If
 
@@ -328,9 +340,13 @@ Partial Public Class cGraph
 					' label rectangle. The primary label block below is then skipped, so the two
 					' never overlap.
 					If .ReplacesPrimaryAxis = True Then
-						g.DrawString(.Label.Text, .Label.Font, New SolidBrush(.Label.TextColor), CType(XAxisLabelRect, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(.Label.Text, .Label.Font, MyBrush, CType(XAxisLabelRect, RectangleF), SF)
+						End Using
 					Else
-						g.DrawString(.Label.Text, .Label.Font, New SolidBrush(.Label.TextColor), CType(XAxisSecondaryLabelRect, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(.Label.Text, .Label.Font, MyBrush, CType(XAxisSecondaryLabelRect, RectangleF), SF)
+						End Using
 					End If
 				End If
 			End With
@@ -347,7 +363,9 @@ Partial Public Class cGraph
 						' added in brackets; for example, label "Load" and unit "U" give "Load
 						' (U)".
 						If TempUnit <> "" Then Temp &= Space(1) & "(" & TempUnit & ")"
-						g.DrawString(Temp, .Label.Font, New SolidBrush(.Label.TextColor), CType(XAxisLabelRect, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(Temp, .Label.Font, MyBrush, CType(XAxisLabelRect, RectangleF), SF)
+						End Using
 					End If
 				End If
 			End With
@@ -369,13 +387,17 @@ Partial Public Class cGraph
 						' which covers the same pixels. Text in it runs bottom to top.
 						s_DummyRec.X = -YAxisLabelRect.Y - YAxisLabelRect.Height
 						s_DummyRec.Y = YAxisLabelRect.X
-						g.DrawString(.Label.Text, .Label.Font, New SolidBrush(.Label.TextColor), CType(s_DummyRec, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(.Label.Text, .Label.Font, MyBrush, CType(s_DummyRec, RectangleF), SF)
+						End Using
 					Else
 						s_DummyRec.Height = YAxisSecondaryLabelRect.Width
 						s_DummyRec.Width = YAxisSecondaryLabelRect.Height
 						s_DummyRec.X = -YAxisSecondaryLabelRect.Y - YAxisSecondaryLabelRect.Height
 						s_DummyRec.Y = YAxisSecondaryLabelRect.X
-						g.DrawString(.Label.Text, .Label.Font, New SolidBrush(.Label.TextColor), CType(s_DummyRec, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(.Label.Text, .Label.Font, MyBrush, CType(s_DummyRec, RectangleF), SF)
+						End Using
 					End If
 				End If
 			End With
@@ -396,7 +418,9 @@ Partial Public Class cGraph
 								.Length, .Force, .Temperature, .LengthUnitSpecial, .SpecialUnitName, True)
 						End With
 						If TempUnit <> "" Then Temp &= Space(1) & "(" & TempUnit & ")"
-						g.DrawString(Temp, .Label.Font, New SolidBrush(.Label.TextColor), CType(s_DummyRec, RectangleF), SF)
+						Using MyBrush As New SolidBrush(.Label.TextColor)
+							g.DrawString(Temp, .Label.Font, MyBrush, CType(s_DummyRec, RectangleF), SF)
+						End Using
 					End If
 				End If
 			End With
@@ -481,7 +505,9 @@ Partial Public Class cGraph
 				' Plot out the header text at the top (but only if the header text is defined as visible - otherwise skip).
 				If Legend.HeaderVisible = True Then
 					With Legend
-						g.DrawString("Legend", .HeaderFont, New SolidBrush(.HeaderColor), CType(LegendRectangle.X + m_BorderPixelsWithText, Single), LegendRectangle.Y + m_BorderPixelsWithText, SF)
+						Using MyBrush As New SolidBrush(.HeaderColor)
+							g.DrawString("Legend", .HeaderFont, MyBrush, CType(LegendRectangle.X + m_BorderPixelsWithText, Single), LegendRectangle.Y + m_BorderPixelsWithText, SF)
+						End Using
 					End With
 				End If
 
@@ -520,12 +546,16 @@ Partial Public Class cGraph
 								YFirstGlyph += CType(LegendSpaceBetweenLines, Integer)
 							End If
 
-							g.DrawLine(PlotFunction.Item(I).GetPen, LegendTextLeftX, LeftXForMaxMin, LegendTextLeftX + LegendGlyphCount, LeftXForMaxMin)
-							g.DrawString(PlotFunction.Item(I).LegendText, Legend.TextFont, New SolidBrush(Legend.TextColor), LegendTextRightX, YFirstGlyph)
+							Using MyPen As Pen = PlotFunction.Item(I).GetPen
+								g.DrawLine(MyPen, LegendTextLeftX, LeftXForMaxMin, LegendTextLeftX + LegendGlyphCount, LeftXForMaxMin)
+							End Using
+							Using MyBrush As New SolidBrush(Legend.TextColor)
+								g.DrawString(PlotFunction.Item(I).LegendText, Legend.TextFont, MyBrush, LegendTextRightX, YFirstGlyph)
+							End Using
 							If PlotFunction.Item(I).ShowMarker Then
 								' The marker is centred on the sample line, 15 pixels from its
 								' left end.
-								DrawMarker(g, CInt(LegendTextLeftX + LegendGlyphCount / 2), LeftXForMaxMin, PlotFunction.Item(I).MarkerShape, PlotFunction.Item(I).GetPen.Color)
+								DrawMarker(g, CInt(LegendTextLeftX + LegendGlyphCount / 2), LeftXForMaxMin, PlotFunction.Item(I).MarkerShape, PlotFunction.Item(I).LineColor)
 							End If
 							LegendRows += 1
 						End If
@@ -736,6 +766,8 @@ Partial Public Class cGraph
 
 		' A new bitmap is made on every call, so nothing from earlier frames remains. A zero sized
 		' picture box throws here just as it does for the background.
+		' The old bitmap is disposed only while this picture box shows it: ExpandMe swaps in another box.
+		Dim OldForeground As Image = If(m_PicBox.Image Is m_ForegroundBitmap, m_ForegroundBitmap, Nothing)
 		m_ForegroundBitmap = New Bitmap(m_PicBox.Width, m_PicBox.Height)
 		g = Graphics.FromImage(m_ForegroundBitmap)
 		'=====================================================================================================================
@@ -759,6 +791,7 @@ Partial Public Class cGraph
 		'=====================================================================================================================
 
 		m_PicBox.Image = CType(m_ForegroundBitmap, Image)
+		If OldForeground IsNot Nothing Then OldForeground.Dispose()
 		g.Dispose()
 	End Sub  'DrawForegroundBitmap()
 
@@ -839,6 +872,7 @@ Partial Public Class cGraph
 
 
 						End If
+						Pen.Dispose()
 					End If
 				End If ' not None
 			End With
@@ -850,7 +884,7 @@ Partial Public Class cGraph
 	Private Sub DrawZoom(ByVal g As Graphics)
 		Dim X1, X2, Y1, Y2 As Double
 		Dim DummyRec As New Rectangle
-		Dim Pen As New Pen(Color.Black)
+		Dim Pen As Pen
 
 
 		' Used to create the graph user drawn Zoom rectangle and it's coordinates
@@ -900,12 +934,13 @@ Partial Public Class cGraph
 		End If
 		DummyRec.Height = CType(Abs(Y2 - Y1), Integer)
 
+		Pen = New Pen(Color.Black)
 		Pen.DashStyle = DashStyle.Dash
 		g.DrawRectangle(Pen, DummyRec)
+		Pen.Dispose()
 	End Sub	'DrawZoom
 
 	Private Sub DrawAnnotationDrag(ByVal g As Graphics)
-		Dim Pen As New Pen(Color.Black)
 
 		' Used to create from a delta X and Y to create the annotation line locations
 		' same as draw zoom rectangle, must be called before draw annotations 
