@@ -120,6 +120,7 @@ Partial Public Class cGraph
                                     g.DrawLine(MyPen, CInt(Math.Round(X1)), CInt(Math.Round(Y1)), CInt(Math.Round(X2)), CInt(Math.Round(Y2)))
                                 End If
                         End Select
+                        MyPen.Dispose()
                     End If
                 End If
             End If
@@ -132,7 +133,7 @@ Partial Public Class cGraph
     ''' is outside the plot area.
     ''' </summary>
     Private Sub DrawRedDot(ByVal g As System.Drawing.Graphics)
-        Dim MyBrush As New System.Drawing.SolidBrush(m_SnapColoredDotColor)
+        Dim MyBrush As System.Drawing.SolidBrush
         Dim MyRadius As Int32 = m_SnapColoredDotRadiusPixels
 
 
@@ -161,7 +162,9 @@ Partial Public Class cGraph
             If SetMousePixelsFromCoordinates(.CoordinateX, .CoordinateY, cx, cy) Then
                 ' The dot is centred by offsetting the radius. For example, r = 4 at (100, 50)
                 ' gives the box 96, 46, 8, 8.
+                MyBrush = New System.Drawing.SolidBrush(m_SnapColoredDotColor)
                 g.FillEllipse(MyBrush, CInt(cx - MyRadius), CInt(cy - MyRadius), 2 * MyRadius, 2 * MyRadius)
+                MyBrush.Dispose()
             End If
 
         End With
@@ -249,6 +252,8 @@ Partial Public Class cGraph
                         DrawTick(MyData.AxisValue, MyData.TextValue, Axis.SecondaryAxis.TicLength, Axis.SecondaryAxis.AxisScaleFont)
                     End If
                 Next i
+                MyPen.Dispose()
+                MyBrush.Dispose()
             End If
             If Axis.GridVisible Then
                 MyPen = New System.Drawing.Pen(Me.m_GridLineColor)
@@ -256,6 +261,7 @@ Partial Public Class cGraph
                     MyData = CType(Axis.SecondaryAxis.AxisData.Item(i), cGraphSecondaryAxisData)
                     If MyData.AxisValue >= StartValue - Slop And MyData.AxisValue <= EndValue + Slop Then DrawGridLine(ToPixel(MyData.AxisValue, PlotRect))
                 Next i
+                MyPen.Dispose()
             End If
             Return True
         End If
@@ -279,6 +285,8 @@ Partial Public Class cGraph
                 MyString.Alignment = System.Drawing.StringAlignment.Near
                 g.DrawString("E" & Exponent.ToString("+00;-00"), Axis.AxisScaleFont, MyBrush, AxisExponentRect.X, AxisExponentRect.Y, MyString)
             End If
+            MyPen.Dispose()
+            MyBrush.Dispose()
         End If
 
         If Axis.GridVisible Then
@@ -292,6 +300,7 @@ Partial Public Class cGraph
                     If MyData.AxisValue >= StartValue - Slop And MyData.AxisValue <= EndValue + Slop Then DrawGridLine(ToPixel(MyData.AxisValue, PlotRect))
                 Next i
             End If
+            MyPen.Dispose()
         End If
 
         Return True
@@ -344,9 +353,12 @@ Partial Public Class cGraph
                             x1 = CType(AxisDataRect.X + (xMath.ALog10(MySecondaryAxisData.AxisValue) - xMath.ALog10(MinValue)) / (xMath.ALog10(MaxValue) - xMath.ALog10(MinValue)) * AxisDataRect.Width, Int32)
                             g.DrawLine(MyPen, x1, y1, x1, y2)
                             MySize = g.MeasureString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
-                            g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), x1, AxisDataRect.Y + AxisDataRect.Height - MySize.Height, MyString)
+                            Using MyBrush As New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
+                                g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, MyBrush, x1, AxisDataRect.Y + AxisDataRect.Height - MySize.Height, MyString)
+                            End Using
                         End If
                     Next i
+                    MyPen.Dispose()
 
                 Else
                     MyString.Alignment = System.Drawing.StringAlignment.Far
@@ -364,10 +376,13 @@ Partial Public Class cGraph
                             MySize = g.MeasureString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
                             ' The label is right-aligned to end half a spacing left of the tick,
                             ' and is vertically centred on it.
-                            g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), CInt(x1 - m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                            Using MyBrush As New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
+                                g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, MyBrush, CInt(x1 - m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                            End Using
 
                         End If
                     Next i
+                    MyPen.Dispose()
                 End If
             End If
             'draw grid
@@ -391,11 +406,12 @@ Partial Public Class cGraph
                         MySecondaryAxisData = CType(Axis.SecondaryAxis.AxisData.Item(i), cGraphSecondaryAxisData)
                         If MySecondaryAxisData.AxisValue >= MinValue - Slop And MySecondaryAxisData.AxisValue <= MaxValue + Slop Then
                             Dim y1 As Int32
-                            y1 = CType(PlotRect.Y + AxisDataRect.Height - (xMath.ALog10(MySecondaryAxisData.AxisValue) - xMath.ALog10(MinValue)) / (xMath.ALog10(MaxValue) - xMath.ALog10(MinValue)) * PlotRect.Height, Int32)
+                            y1 = CType(PlotRect.Y + PlotRect.Height - (xMath.ALog10(MySecondaryAxisData.AxisValue) - xMath.ALog10(MinValue)) / (xMath.ALog10(MaxValue) - xMath.ALog10(MinValue)) * PlotRect.Height, Int32)
                             g.DrawLine(MyPen, x1, y1, x2, y1)
                         End If
                     Next i
                 End If
+                MyPen.Dispose()
             End If
         Else
 
@@ -427,8 +443,11 @@ Partial Public Class cGraph
                             MyExponentString = "1E+" & Format(CurrentValue, "00")
                         End If
 
-                        g.DrawString(MyExponentString, Axis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.AxisScaleTextColor), x1, AxisExponentRect.Y, MyString)
+                        Using MyBrush As New System.Drawing.SolidBrush(Axis.AxisScaleTextColor)
+                            g.DrawString(MyExponentString, Axis.AxisScaleFont, MyBrush, x1, AxisExponentRect.Y, MyString)
+                        End Using
                     Next i
+                    MyPen.Dispose()
                 Else
                     'draw tic marks and numbers
                     MyString.Alignment = System.Drawing.StringAlignment.Far
@@ -451,8 +470,11 @@ Partial Public Class cGraph
                             MyExponentString = "1E+" & Format(CurrentValue, "00")
                         End If
 
-                        g.DrawString(MyExponentString, Axis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.AxisScaleTextColor), CInt(x1 - m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                        Using MyBrush As New System.Drawing.SolidBrush(Axis.AxisScaleTextColor)
+                            g.DrawString(MyExponentString, Axis.AxisScaleFont, MyBrush, CInt(x1 - m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                        End Using
                     Next i
+                    MyPen.Dispose()
                 End If
             End If
             'draw grid
@@ -503,6 +525,7 @@ Partial Public Class cGraph
                         Next
                     Next i
                 End If
+                MyPen.Dispose()
             End If
         End If
 
@@ -534,7 +557,7 @@ Partial Public Class cGraph
         'get the min and max exponent values
         MyLogValue = xMath.ALog10(MinValue)
         ' Convert the value range to whole decade exponents. For a positive log this takes the
-        ' ceiling, and the decrement below then lowers the minimum by one. For example, Min 50
+        ' ceiling, and the decrement below then lowers an inexact minimum by one. For example, Min 50
         ' gives 2 then 1, Min 0.05 gives -2, Max 500 gives 3, and Max 0.05 gives -2 then -1.
         If MyLogValue <= 0 Then
             MyMinValue = CType(Int(MyLogValue), Int32)
@@ -547,10 +570,10 @@ Partial Public Class cGraph
         Else
             MyMaxValue = CType(-Int(-(MyLogValue)), Int32)
         End If
-        If MyMinValue > 0 Then
+        If MyMinValue > 0 AndAlso MyMinValue > xMath.ALog10(MinValue) Then
             MyMinValue = MyMinValue - 1
         End If
-        If MyMaxValue < 0 Then
+        If MyMaxValue < 0 AndAlso MyMaxValue < xMath.ALog10(MaxValue) Then
             MyMaxValue = MyMaxValue + 1
         End If
         MyNumber = MyMaxValue - MyMinValue
@@ -638,9 +661,12 @@ Partial Public Class cGraph
                         x1 = CType(AxisSecondaryDataRect.X + (xMath.ALog10(MySecondaryAxisData.AxisValue) - xMath.ALog10(MyCurrentValue)) / (xMath.ALog10(MyMaxValue) - xMath.ALog10(MyCurrentValue)) * AxisSecondaryDataRect.Width, Int32)
                     End If
                     g.DrawLine(MyPen, x1, y1, x1, y2)
-                    g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), x1, AxisSecondaryDataRect.Y, MyString)
+                    Using MyBrush As New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
+                        g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, MyBrush, x1, AxisSecondaryDataRect.Y, MyString)
+                    End Using
                 End If
             Next j
+            MyPen.Dispose()
         Else
             ' On the Y axis the ticks start at the left edge, and labels are left-aligned half a
             ' spacing right of them.
@@ -657,10 +683,13 @@ Partial Public Class cGraph
                         y1 = CType(AxisSecondaryDataRect.Y + AxisSecondaryDataRect.Height - (xMath.ALog10(MySecondaryAxisData.AxisValue) - xMath.ALog10(MyCurrentValue)) / (xMath.ALog10(MyMaxValue) - xMath.ALog10(MyCurrentValue)) * AxisSecondaryDataRect.Height, Int32)
                     End If
                     g.DrawLine(MyPen, x1, y1, x2, y1)
-                    MySize = g.MeasureString(MySecondaryAxisData.TextValue, Axis.AxisScaleFont)
-                    g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor), CInt(x2 + m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                    MySize = g.MeasureString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont)
+                    Using MyBrush As New System.Drawing.SolidBrush(Axis.SecondaryAxis.AxisScaleTextColor)
+                        g.DrawString(MySecondaryAxisData.TextValue, Axis.SecondaryAxis.AxisScaleFont, MyBrush, CInt(x2 + m_SpacePixels / 2), CInt(y1 - MySize.Height / 2), MyString)
+                    End Using
                 End If
             Next j
+            MyPen.Dispose()
         End If
 
         Return True
@@ -686,7 +715,9 @@ Partial Public Class cGraph
                     Rect.Width = Rect.Width - 2 * MyWidth
                     Rect.Height = Rect.Height - 2 * MyWidth
                 End If
-                g.DrawRectangle(New System.Drawing.Pen(.LineColor, .LineWidth), Rect)
+                Using MyPen As New System.Drawing.Pen(.LineColor, .LineWidth)
+                    g.DrawRectangle(MyPen, Rect)
+                End Using
             End If
         End With
 

@@ -185,6 +185,7 @@ Partial Public Class cGraph
             End If
 
           Next PlotPointIndex
+          PlotPen.Dispose()
 
         End If
 
@@ -317,10 +318,14 @@ Partial Public Class cGraph
             ScreenRectangle.Width = CInt(TextSize.Width) + 1
             ScreenRectangle.Height = CInt(TextSize.Height)
 
-            g.FillRectangle(New SolidBrush(ActiveAnnotation.BackColor), ScreenRectangle)
+            Using MyBrush As New SolidBrush(ActiveAnnotation.BackColor)
+              g.FillRectangle(MyBrush, ScreenRectangle)
+            End Using
 
             StringFormat.Alignment = ActiveAnnotation.Alignment
-            g.DrawString(ActiveAnnotation.Text, ActiveAnnotation.Font, New SolidBrush(ActiveAnnotation.TextColor), ScreenRectangle, StringFormat)
+            Using MyBrush As New SolidBrush(ActiveAnnotation.TextColor)
+              g.DrawString(ActiveAnnotation.Text, ActiveAnnotation.Font, MyBrush, ScreenRectangle, StringFormat)
+            End Using
 
             If ActiveAnnotation.BorderLineVisible And ActiveAnnotation.BorderLineWidth > 1 Then
               ' The pen is centred on the rectangle edge, so the box grows by half the extra pen
@@ -334,7 +339,9 @@ Partial Public Class cGraph
             End If
 
             If ActiveAnnotation.BorderLineVisible Then
-              g.DrawRectangle(New Pen(ActiveAnnotation.BorderLineColor, CSng(ActiveAnnotation.BorderLineWidth)), ScreenRectangle)
+              Using MyPen As New Pen(ActiveAnnotation.BorderLineColor, CSng(ActiveAnnotation.BorderLineWidth))
+                g.DrawRectangle(MyPen, ScreenRectangle)
+              End Using
             End If
 
             ' The saved text rectangle includes any border growth.
@@ -400,7 +407,9 @@ Partial Public Class cGraph
                 End If
               End If
 
-              g.DrawLine(New Pen(ActiveAnnotation.AttachLineColor, CSng(ActiveAnnotation.AttachLineWidth)), AttachPoint_ScreenX, AttachPoint_ScreenY, FreeEndPoint_ScreenX, FreeEndPoint_ScreenY)
+              Using MyPen As New Pen(ActiveAnnotation.AttachLineColor, CSng(ActiveAnnotation.AttachLineWidth))
+                g.DrawLine(MyPen, AttachPoint_ScreenX, AttachPoint_ScreenY, FreeEndPoint_ScreenX, FreeEndPoint_ScreenY)
+              End Using
 
             End If
 
@@ -452,6 +461,8 @@ Partial Public Class cGraph
         ' The circle is filled and then outlined in the same colour, so its edge matches the
         ' fill.
         g.DrawEllipse(MarkerPen, DrawRect)
+        MarkerBrush.Dispose()
+        MarkerPen.Dispose()
       Case eMarkerShapeType.Square
         SquareBrush = New SolidBrush(MarkerColor)
         SquareHalfWidth = 3
@@ -460,6 +471,7 @@ Partial Public Class cGraph
         DrawRect.Width = 2 * SquareHalfWidth
         DrawRect.Height = DrawRect.Width
         g.FillRectangle(SquareBrush, DrawRect)
+        SquareBrush.Dispose()
       Case eMarkerShapeType.Diamond
         Dim SolidBrush As New SolidBrush(MarkerColor)
         Dim HalfDiagonal As Integer = 4
@@ -473,6 +485,7 @@ Partial Public Class cGraph
         PointList(3).X = x
         PointList(3).Y = y + HalfDiagonal
         g.FillPolygon(SolidBrush, PointList)
+        SolidBrush.Dispose()
       ' The triangle points up: its apex is 4 above y and its base 4 below, 8 wide.
       Case eMarkerShapeType.Triangle
         Dim SolidBrush As New SolidBrush(MarkerColor)
@@ -485,16 +498,19 @@ Partial Public Class cGraph
         PointList(2).X = x - HalfSide
         PointList(2).Y = y + HalfSide
         g.FillPolygon(SolidBrush, PointList)
+        SolidBrush.Dispose()
       Case eMarkerShapeType.X
         Dim Pen As New Pen(MarkerColor, 2)
         Dim PixelWidth As Integer = 3
         g.DrawLine(Pen, x - PixelWidth, y - PixelWidth, x + PixelWidth, y + PixelWidth)
         g.DrawLine(Pen, x - PixelWidth, y + PixelWidth, x + PixelWidth, y - PixelWidth)
+        Pen.Dispose()
       Case eMarkerShapeType.Cross
         Dim Pen As New Pen(MarkerColor, 2)
         Dim PixelWidth As Integer = 4
         g.DrawLine(Pen, x - PixelWidth, y, x + PixelWidth, y)
         g.DrawLine(Pen, x, y + PixelWidth, x, y - PixelWidth)
+        Pen.Dispose()
     End Select
 
     Return True
