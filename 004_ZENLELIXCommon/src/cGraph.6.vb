@@ -536,9 +536,11 @@ Partial Public Class cGraph
             m_SnapCoordinatesLabelType = eCoordinatesLabelType.Snapped
             MouseX = xSnapped
             MouseY = ySnapped
-            ' A snap reports the stored point's raw X and Y, not values derived from pixels.
-            x = m_PlotFunction.Item(DotIndexPlotFunction).PlotPoints.Item(DotIndexPoint).X
-            y = m_PlotFunction.Item(DotIndexPlotFunction).PlotPoints.Item(DotIndexPoint).Y
+            ' A snap reports the stored point's X and Y times the function's scale factors, not values derived from pixels.
+            x = m_PlotFunction.Item(DotIndexPlotFunction).PlotPoints.Item(DotIndexPoint).X * _
+                m_PlotFunction.Item(DotIndexPlotFunction).ScaleFactorX
+            y = m_PlotFunction.Item(DotIndexPlotFunction).PlotPoints.Item(DotIndexPoint).Y * _
+                m_PlotFunction.Item(DotIndexPlotFunction).ScaleFactorY
         Else
             'we must get mouse coordinates from MouseX, MouseY
             GetMouseCoordinates(MouseX, MouseY, x, y, PrimaryCoordinateStr, SecondaryCoordinateStr, True)

@@ -284,13 +284,13 @@ Partial Public Class cGraph
                 If First <> Last Then
                     Dim strLine As String = ""
                     strLine = Space(3) & "{Before:" & VB.Space(1)
-                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(First).X, Me.m_YAxis.UnitsTypeForLabels)
+                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(First).X * Me.m_PlotFunction.Item(PFNumber).ScaleFactorX, Me.m_YAxis.UnitsTypeForLabels)
                     strLine = strLine & "," & VB.Space(1)
-                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(First).Y, Me.m_YAxis.UnitsTypeForLabels)
+                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(First).Y * Me.m_PlotFunction.Item(PFNumber).ScaleFactorY, Me.m_YAxis.UnitsTypeForLabels)
                     strLine = strLine & Space(4) & "After:" & VB.Space(1)
-                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(Last).X, Me.m_YAxis.UnitsTypeForLabels)
+                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(Last).X * Me.m_PlotFunction.Item(PFNumber).ScaleFactorX, Me.m_YAxis.UnitsTypeForLabels)
                     strLine = strLine & "," & VB.Space(1)
-                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(Last).Y, Me.m_YAxis.UnitsTypeForLabels)
+                    strLine = strLine & cDisplayUnit.GetDisplayValueWithNoConversion(Me.m_PlotFunction.Item(PFNumber).PlotPoints.Item(Last).Y * Me.m_PlotFunction.Item(PFNumber).ScaleFactorY, Me.m_YAxis.UnitsTypeForLabels)
                     strLine = strLine & "}"
 
                     CoordString = CoordString & strLine
