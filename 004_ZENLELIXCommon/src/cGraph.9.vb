@@ -444,7 +444,7 @@ Partial Public Class cGraph
 
                         If Trim(DummyLegend) = "" Then
                             'this is not visible, but we have to put something in the list...
-                            DummyLegend = "Plot Function" & Space(1) & MyIndex
+                            DummyLegend = "Plot Function" & Space(1) & i
                         End If
 
                         DescriptionList(MyIndex) = DummyLegend
