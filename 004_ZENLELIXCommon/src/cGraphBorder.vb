@@ -304,7 +304,7 @@ Public Class cGraphBorder
                 End Select
 
                 'set the border visibility from the user text
-                If StrComp("T", pString.Substring(0, 1), CompareMethod.Text) = 0 Then
+                If pString.Length > 0 AndAlso StrComp("T", pString.Substring(0, 1), CompareMethod.Text) = 0 Then
                     ' Only the first character is compared, ignoring case. Any text starting
                     ' with "T" or "t" turns the border on, and anything else turns it off.
                     newBorder.Visible = True
