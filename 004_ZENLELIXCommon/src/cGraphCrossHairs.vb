@@ -406,7 +406,7 @@ Public Class cGraphCrossHairs
 
                 ' Only the first character counts, and case is ignored. For example, "both" and
                 ' "B" give Both, and "x" gives None.
-                If StrComp("N", s.Substring(0, 1), CompareMethod.Text) = 0 Then
+                If s.Length = 0 OrElse StrComp("N", s.Substring(0, 1), CompareMethod.Text) = 0 Then
                     CameFromFormCrossHair.CrossHairType = cGraph.eMouseCrossHairType.None
                 ElseIf StrComp("H", s.Substring(0, 1), CompareMethod.Text) = 0 Then
                     CameFromFormCrossHair.CrossHairType = cGraph.eMouseCrossHairType.Horizontal
