@@ -302,14 +302,15 @@ Public Class cGraphLabel
     ''' no effect.
     ''' </summary>
     Public Function Measure(ByVal g As Graphics, Optional ByVal MaxWidth As Integer = 0) As SizeF
-        Dim s As New StringFormat
-        s.Alignment = m_Alignment
+        Using s As New StringFormat
+            s.Alignment = m_Alignment
 
-        If MaxWidth > 0 Then
-            Return g.MeasureString(m_Text, Font, MaxWidth, s)
-        End If
+            If MaxWidth > 0 Then
+                Return g.MeasureString(m_Text, Font, MaxWidth, s)
+            End If
 
-        Return g.MeasureString(m_Text, Font)
+            Return g.MeasureString(m_Text, Font)
+        End Using
 
     End Function
 
