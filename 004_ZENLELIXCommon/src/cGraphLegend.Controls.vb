@@ -57,7 +57,7 @@ Partial Public Class cGraphLegend
 
 
                 ' ... and return something ...
-                Select Case StrComp("T", stringVal.Substring(0, 1), CompareMethod.Text)  'Visible By Default "T","t". If not assume false. Trust that procedures in the above cGraph and cGraphAxis classes will pass a string that isn't garbage.
+                Select Case StrComp("T", If(stringVal.Length > 0, stringVal.Substring(0, 1), ""), CompareMethod.Text)  'Visible By Default "T","t". If not assume false. Trust that procedures in the above cGraph and cGraphAxis classes will pass a string that isn't garbage.
                     Case Is = 0
                         lvalue.Visible = True
                     Case Else
