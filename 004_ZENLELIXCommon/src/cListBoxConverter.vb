@@ -43,6 +43,10 @@ Friend Class cListBoxConverter : Inherits TypeConverter
   ' Overrides the ConvertTo method of TypeConverter.
   Public Overloads Overrides Function ConvertTo(ByVal context As System.ComponentModel.ITypeDescriptorContext, ByVal culture As System.Globalization.CultureInfo, ByVal value As Object, ByVal destinationType As System.Type) As Object
 
+    If destinationType Is GetType(Integer) Then
+      Return Convert.ToInt32(value, culture)
+    End If
+
     Dim ListBoxEditorDatas As List(Of cListBoxEditorData) = xForm.ListBoxEditorDatas
 
     For Each Data As cListBoxEditorData In ListBoxEditorDatas
