@@ -423,7 +423,7 @@ Public MustInherit Class cModelBase 'Inherits System.ComponentModel.ExpandableOb
             If MyPropertyDescriptor IsNot Nothing Then
                 'Get the browsable attribute
                 MyBrowsableAttribute = TryCast(MyPropertyDescriptor.Attributes(GetType(BrowsableAttribute)), BrowsableAttribute)
-                If MyBrowsableAttribute IsNot Nothing Then
+                If MyBrowsableAttribute IsNot Nothing AndAlso Not Object.ReferenceEquals(MyBrowsableAttribute, BrowsableAttribute.Default) AndAlso Not Object.ReferenceEquals(MyBrowsableAttribute, BrowsableAttribute.Yes) AndAlso Not Object.ReferenceEquals(MyBrowsableAttribute, BrowsableAttribute.No) Then
                     'Access the value field holding browsable ("browsable" on .NET Framework, the
                     'auto-property's backing field on Mono)
                     MyField = MyBrowsableAttribute.GetType.GetField("Browsable", System.Reflection.BindingFlags.Instance Or System.Reflection.BindingFlags.NonPublic Or System.Reflection.BindingFlags.IgnoreCase)
