@@ -1,4 +1,5 @@
 Imports System.Reflection
+Imports System.Collections.Generic
 Imports System.Linq.Expressions
 
 Public Class cReflectionHelper
@@ -60,11 +61,22 @@ Public Class cReflectionHelper
     End Function
 
     ''' <summary>
-    ''' Takes the text of the lambda after its first '.'. For a lambda shown as "a =&gt;
+    ''' For a lambda with a parameter, takes the text of the lambda after its first '.'. For a
+    ''' parameterless lambda, gives the property path after the captured object. For a lambda shown as "a =&gt;
     ''' a.Label.Font" the result is "Label.Font". A lambda text with no '.' gives "".
     ''' </summary>
     Public Shared Function GetPropertyNameFullImpl(ByVal p As LambdaExpression) As String
         Dim prop As String = p.ToString
+
+        If p.Parameters.Count = 0 Then
+            Dim names As New List(Of String)
+            Dim m As MemberExpression = TryCast(p.Body, MemberExpression)
+            While m IsNot Nothing AndAlso TypeOf m.Expression Is MemberExpression
+                names.Insert(0, m.Member.Name)
+                m = CType(m.Expression, MemberExpression)
+            End While
+            Return String.Join(".", names.ToArray())
+        End If
 
         For i As Integer = 0 To prop.Length - 1
             If prop.Substring(i, 1) = "." Then
