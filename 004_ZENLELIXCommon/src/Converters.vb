@@ -98,9 +98,9 @@ Public Class cDataGridViewConverter
         End If
         'test for bound value
         If UnitsType = cDisplayUnit.eType.UnitlessLong Then
-          ' CInt rounds to the nearest whole number, with ties to even, so the bound checks see
-          ' the rounded number. It throws when the text is outside the Integer range.
-          vNumber = CInt(s)
+          ' CLng rounds to the nearest whole number, with ties to even, so the bound checks see
+          ' the rounded number.
+          vNumber = CLng(s)
         Else
           vNumber = CDbl(s)
         End If
@@ -381,7 +381,7 @@ Friend Class cGlobalConverter
         End If
         'test for bound value
         If UnitsType = cDisplayUnit.eType.UnitlessLong Then
-          vNumber = CInt(s)
+          vNumber = CLng(s)
         Else
           vNumber = CDbl(s)
         End If

@@ -150,7 +150,7 @@ Public Class cTextBoxDataBinding
       Dim MyValue As Object
 
       If Units = cDisplayUnit.eType.UnitlessLong Then
-        MyValue = CInt(MyString)
+        MyValue = CLng(MyString)
       Else
         MyValue = CDbl(MyString)
       End If
