@@ -193,6 +193,7 @@ Public Class cComboBoxEditor
           editorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
           ' A new ListBox is made on every edit, so items from an earlier property never carry
           ' over.
+          If Not Me.dropDownEditor Is Nothing Then Me.dropDownEditor.Dispose()
           Me.dropDownEditor = New ListBox()
           '---
           Me.dropDownEditor.Items.Clear()
@@ -299,6 +300,7 @@ Public Class cCustomCollectionEditor
       '--- Add Help
       xHelp.SetHelp(myForm, myForm.HelpProvider1, 151)
       CatalogID = ""
+      m_Container = Nothing
       ' For cModelBase values, a missing Container throws before the dialog is shown. Other values
       ' reach the form with an empty CatalogID.
       If TypeOf value Is cModelBase Then
@@ -345,7 +347,7 @@ Public Class cCustomCollectionEditor
     '--- This assists as a container to determine formulas are consistent
     '--- This allows a multiple propertys function or
     '--- change object type from dependent object to independent object function
-    m_Container.UpdateValues(m_PropertyName, Nothing)
+    If Not m_Container Is Nothing Then m_Container.UpdateValues(m_PropertyName, Nothing)
   End Sub
 
 End Class
@@ -438,6 +440,7 @@ Class cListBoxEditor
     If Not context Is Nothing And Not provider Is Nothing Then
       Dim editorService As IWindowsFormsEditorService
       editorService = CType(provider.GetService(GetType(IWindowsFormsEditorService)), IWindowsFormsEditorService)
+      If Not Me.dropDownEditor Is Nothing Then Me.dropDownEditor.Dispose()
       Me.dropDownEditor = New ListBox()
       '---
       Dim ListBoxEditorData As cListBoxEditorData
@@ -495,11 +498,13 @@ Class cListBoxEditor
       '--- Open a list of options
       editorService.DropDownControl(Me.dropDownEditor)
       '---
-      For fIndex = 0 To ListUBound
-        ' The selection is mapped back by display text. With duplicate display strings, the first
-        ' one's value is returned. No match falls to the base editor.
-        If StrComp(dropDownEditor.Text, DisplayStringList(fIndex), CompareMethod.Text) = 0 Then Return PropertyValueList(fIndex)
-      Next fIndex
+      If Not DisplayStringList Is Nothing Then
+        For fIndex = 0 To ListUBound
+          ' The selection is mapped back by display text. With duplicate display strings, the first
+          ' one's value is returned. No match falls to the base editor.
+          If StrComp(dropDownEditor.Text, DisplayStringList(fIndex), CompareMethod.Text) = 0 Then Return PropertyValueList(fIndex)
+        Next fIndex
+      End If
     End If
     Return MyBase.EditValue(context, provider, value)
   End Function
