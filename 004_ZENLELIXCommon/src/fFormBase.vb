@@ -61,7 +61,7 @@ Public Class fFormBase
     Protected Overrides Sub WndProc(ByRef m As System.Windows.Forms.Message)
         Const WM_SYSCOMMAND As Integer = &H112
         Const SC_CLOSE As Integer = &HF060
-        If (m.Msg = WM_SYSCOMMAND) And (m.WParam.ToInt32 = SC_CLOSE) Then
+        If (m.Msg = WM_SYSCOMMAND) And ((m.WParam.ToInt32 And &HFFF0) = SC_CLOSE) Then
             If Not (Me.CancelButton Is Nothing) Then
                 Me.CancelButton.PerformClick()
             End If

@@ -26,7 +26,7 @@ Friend Class fSelectItem
         MyBase.WndProc(m)
         ' 0x112 is WM_SYSCOMMAND and 0xF060 is SC_CLOSE. Closing from the title bar is handled as
         ' if Cancel was pressed.
-        If m.Msg = &H112 And m.WParam.ToInt32 = CInt(&HF060) Then
+        If m.Msg = &H112 And (m.WParam.ToInt32 And &HFFF0) = CInt(&HF060) Then
             If Not Me.CancelButton Is Nothing Then Me.CancelButton.PerformClick()
         End If
     End Sub

@@ -35,7 +35,7 @@ Friend Class fNamedItem
         '
         Const WM_SYSCOMMAND As Integer = 274
         Const SC_CLOSE As Integer = 61536 '&HF060&
-        If (m.Msg = WM_SYSCOMMAND) And (m.WParam.ToInt32 = SC_CLOSE) AndAlso (Me.CancelButton IsNot Nothing) Then
+        If (m.Msg = WM_SYSCOMMAND) And ((m.WParam.ToInt32 And &HFFF0) = SC_CLOSE) AndAlso (Me.CancelButton IsNot Nothing) Then
             Me.CancelButton.PerformClick()
         End If
     End Sub
