@@ -125,6 +125,13 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
                 ' Save the currently selected command in case the user wants to revert back to it:
                 m_CurrentObject = m_CollectionBase(i).Clone
 
+                ' Detach the change handler of the previously shown item:
+                Try
+                    RemoveHandler PropertyGrid1.PropertyValueChanged, AddressOf m_CollectionBase(m_CurrentIndex).PropertyValueChanged
+                Catch ex As Exception
+                    ' Do nothing...
+                End Try
+
                 ' Set Index to current entry saved for setting ListBox1 selected value:
                 m_CurrentIndex = i
 
@@ -168,9 +175,9 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
         ' Add new collection item to m_Pointer array and reset ListBox1 values.
         SetListBoxDataSource()
         ' Select the ListBox item that matches the newly added item in the collection:
-        For i = 0 To ListBox1.Items.Count - 1
+        For i = ListBox1.Items.Count - 1 To 0 Step -1
             ' Matching is on display text, so when several items share the same ToString text, the
-            ' first of them is selected.
+            ' last of them, which is the new item, is selected.
             If ListBox1.Items(i).ToString = m_CollectionBase(m_CollectionBase.Count - 1).ToString Then
                 ListBox1.SelectedIndex = i
                 Exit For
@@ -187,6 +194,7 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
 
         ' Copy the selected cmd object:
         i = GetCollectionIndex()
+        If i < 0 Then Exit Sub
 
         ' Add a clone of the selected item to the collection. The source is listed, so it is
         ' Alive, and the clone shows up as the last list entry; a named collection's Add gives it
@@ -387,6 +395,7 @@ Public Class fPropGridBaseCollection : Inherits fFormBase
         If ListBox1.SelectedIndex >= 0 Then
             Return Me.m_Pointer(ListBox1.SelectedIndex)
         End If
+        Return -1
     End Function
 #End Region
 
