@@ -8,6 +8,7 @@ Public Class fPropGridNamedCollection
 #Region "Class Members"
 
 	Private m_CollectionNamed As INamedCollection
+	Private m_GridHandler As System.Windows.Forms.PropertyValueChangedEventHandler
 
 #End Region
 
@@ -28,7 +29,9 @@ Public Class fPropGridNamedCollection
 				GroupBox3.Text = "Property:" & Space(2) & m_CollectionNamed(index).Name
 
 				Try
-					AddHandler PropertyGrid1.PropertyValueChanged, AddressOf m_CollectionNamed(index).PropertyValueChanged
+					If m_GridHandler IsNot Nothing Then RemoveHandler PropertyGrid1.PropertyValueChanged, m_GridHandler
+					m_GridHandler = AddressOf m_CollectionNamed(index).PropertyValueChanged
+					AddHandler PropertyGrid1.PropertyValueChanged, m_GridHandler
 				Catch ex As Exception
 				End Try
 
@@ -57,14 +60,14 @@ Public Class fPropGridNamedCollection
 		ListBox1.SelectedValue = model.Name
 		' With only one item, the selection handler is called directly so the grid shows the new
 		' item.
-		If m_CollectionNamed.Count = 1 Then ListBox1_SelectedIndexChanged(New Object, New System.EventArgs)
+		If m_ArrayList.Count = 1 Then ListBox1_SelectedIndexChanged(New Object, New System.EventArgs)
 	End Sub
 
 	Protected Overrides Sub cmdAddCopy_Click(ByVal sender As Object, ByVal e As System.EventArgs)
 		Dim model As cModelNamed
 		Dim index As Integer
 
-		index = m_CollectionNamed.GetIndex(ListBox1.SelectedValue.ToString)
+		index = GetCollectionIndex()
 
 		If index >= 0 Then
 			model = CType(m_CollectionNamed.Item(index).Clone, cModelNamed)
