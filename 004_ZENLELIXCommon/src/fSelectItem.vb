@@ -97,7 +97,7 @@ Friend Class fSelectItem
 
     Private Sub lstItems_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstItems.MouseDoubleClick
         ' Only a left double-click confirms the selection.
-        If e.Button = MouseButtons.Left Then
+        If e.Button = MouseButtons.Left AndAlso cmdOK.Enabled Then
             cmdOK_Click(sender, New System.EventArgs)
         End If
     End Sub
