@@ -761,8 +761,8 @@ Public Class xForm
         Dim btnCancel As Button
         Dim btnOK As Button
         Dim CurrentTextBox As TextBox
-        Dim isShiftKeyPressed As Boolean = False
-        Dim isCtrlKeyPressed As Boolean = False
+        Dim isShiftKeyPressed As Boolean = My.Computer.Keyboard.ShiftKeyDown
+        Dim isCtrlKeyPressed As Boolean = My.Computer.Keyboard.CtrlKeyDown
         Dim f As Form
 
         f = TryCast(EventSender, Form)
@@ -1136,7 +1136,7 @@ Public Class xForm
             g.ReleaseHdc(dHdc)
 
             g.Dispose()
-            g.Dispose()
+            desImage.Dispose()
 
             GC.Collect()
             GC.WaitForPendingFinalizers()
@@ -1943,6 +1943,8 @@ ReturnFalse:
         Dim str As String
         Dim LenS As Integer
 
+        ' The label's own spaces become no-break spaces, so Squeeze removes only the padding.
+        s = Replace(s, " ", ChrW(160))
         LenS = CType(Len(s), Integer)
 
         ' The arrays are used from index 1 to LenS. An empty label makes c(1) out of range, so
@@ -1986,7 +1988,7 @@ ReturnFalse:
         For index = n1 To n2
             num = CType(Asc(Mid(UCase(s), index, 1)), Integer)
             If kind = "A" Then
-                If num >= Asc("A") And num <= Asc("Z") Then
+                If Not (num >= Asc("0") And num <= Asc("9") Or num = Asc(".") Or num = Asc("-") Or num = Asc("/") Or num = Asc("_")) Then
                     m = m + 1
                 Else
                     Exit For
@@ -2009,7 +2011,7 @@ ReturnFalse:
     End Function
     ''' <summary>
     ''' Removes every space from the string, which undoes the padding added by AlignLabel before the
-    ''' sorted keys are written back.
+    ''' sorted keys are written back, and turns the no-break spaces back into the label's spaces.
     ''' </summary>
     Private Shared Function Squeeze(ByRef s As String) As String
 
@@ -2017,7 +2019,7 @@ ReturnFalse:
 
         For index = 1 To Len(s)
             If Mid(s, index, 1) <> " " Then
-                Squeeze = Squeeze & Mid(s, index, 1)
+                Squeeze = Squeeze & Replace(Mid(s, index, 1), ChrW(160), " ")
             End If
         Next index
 
@@ -2123,7 +2125,7 @@ InputError:
                 s = "..." & ss.Substring((i - 1), (ss.Length - i) + 1)
                 myTextSize = TextRenderer.MeasureText(s, font)
                 If myTextSize.Width > width Then
-                    s = "..." & s.Substring(3, s.Length - 3)
+                    s = "..." & s.Substring(4, s.Length - 4)
                     Exit For
                 End If
             Next
