@@ -103,8 +103,8 @@ Module General
     End Function
 
     ''' <summary>
-    ''' Works like GetInteger but through CDbl, which follows the current culture's decimal
-    ''' separator and also accepts exponent forms such as "1.5E3". Blank, missing and unparsable
+    ''' Works like GetInteger but parses with the invariant culture, so the decimal separator is
+    ''' always a dot, and also accepts exponent forms such as "1.5E3". Blank, missing and unparsable
     ''' fields give 0.
     ''' </summary>
     Function GetDouble(ByVal inputLine As String, ByVal start As Integer, ByVal length As Integer) As Double
@@ -116,7 +116,7 @@ Module General
             If value = "" Then
                 GetDouble = 0
             Else
-                GetDouble = CDbl(value)
+                GetDouble = Double.Parse(value, System.Globalization.CultureInfo.InvariantCulture)
             End If
 
         Catch ex As Exception
@@ -137,7 +137,7 @@ Module General
             If value = "" Then
                 GetDoubleZero = -1
             Else
-                GetDoubleZero = CDbl(value)
+                GetDoubleZero = Double.Parse(value, System.Globalization.CultureInfo.InvariantCulture)
             End If
 
         Catch ex As Exception
@@ -429,7 +429,7 @@ Module General
                         Case ForceUnit.Kip
                             GetForceFactor = 453.592369999
                         Case ForceUnit.MegaKilogram
-                            GetForceFactor = 1000.0
+                            GetForceFactor = 1000000.0
                         Case ForceUnit.MegaKilonewton
                             GetForceFactor = 101971621.298
                         Case ForceUnit.Meganewton
@@ -505,7 +505,7 @@ Module General
                 Case ForceUnit.MegaKilogram
                     Select Case fromUnits
                         Case ForceUnit.Kilogram
-                            GetForceFactor = 0.001
+                            GetForceFactor = 0.000001
                         Case ForceUnit.Kilonewton
                             GetForceFactor = 0.00010197162129779283
                         Case ForceUnit.Kip
