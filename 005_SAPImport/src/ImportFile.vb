@@ -118,7 +118,7 @@ Public Class ImportFile
         End If
 
         'if SAP2000 model is not empty, prompt user if they want to append to the structure
-        If SapModel.PointObj.Count > 1 Then
+        If SapModel.PointObj.Count > 0 Then
             If Not Me.PromptToAppend() Then
                 'user cancelled the import operation
                 Return False
@@ -127,8 +127,7 @@ Public Class ImportFile
 
         pUnits = SapModel.GetPresentUnits()
 		' A new blank model replaces the current one when it has no points or the user answered
-		' No. A model with exactly one point skips the prompt, so it is replaced unless Append is
-		' already True, which can carry over from an earlier call on this instance.
+		' No.
 		If SapModel.PointObj.Count < 1 Or Not Me.Append Then
 
             '--------------------------------------------------------------------------------
@@ -346,6 +345,7 @@ Public Class ImportFile
             Using stepInput As New System.IO.StreamReader(fileName)
 
                 count = 0
+                inUnits = Nothing
                 ' The body runs at least once, so an empty file gives count 1 with buf Nothing.
                 ' For StruCAD*3D, StartsWith then throws, and the method returns False.
                 Do
