@@ -55,6 +55,7 @@ Public Class ImportLog
         mnuViewMessages.Checked = m_showMessages
         mnuViewWarnings.Checked = m_showWarnings
         mnuViewErrors.Checked = m_showErrors
+        mnuViewLines.Checked = m_showLinesNotImported
 
         '--- Set the text on the toolbar buttons
         tsbMessages.Text = "0 Messages"
