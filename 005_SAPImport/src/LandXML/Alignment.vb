@@ -1,5 +1,6 @@
 Imports System.Xml
 Imports System.Windows.Forms
+Imports System.Globalization
 
 Namespace LandXML
 ''' <summary>
@@ -128,10 +129,10 @@ Public Class Alignment
     ''' </summary>
     Public Sub ReadAlignment(ByVal reader As XmlReader, ByRef log As ImportLog)
         m_Name = reader.GetAttribute("name", "")
-        ' length and staStart convert implicitly to Double, so a value that is not a number throws
+        ' length and staStart convert to Double, so a value that is not a number throws
         ' here.
-        m_Length = reader.GetAttribute("length", "")
-        m_StaStart = reader.GetAttribute("staStart", "")
+        m_Length = Convert.ToDouble(reader.GetAttribute("length", ""), CultureInfo.InvariantCulture)
+        m_StaStart = Convert.ToDouble(reader.GetAttribute("staStart", ""), CultureInfo.InvariantCulture)
         m_Desc = reader.GetAttribute("desc", "")
         m_OID = reader.GetAttribute("oID", "")
         m_State = Helper.GetStateType(reader.GetAttribute("state", ""))
@@ -148,7 +149,8 @@ Public Class Alignment
                         m_CoordGeom.ReadCoordGeom(reader, log)
                     Case "AlignPIs"
                         'Needs to loop through AlignPI items
-                        While reader.Read
+                        Dim emptyAlignPIs As Boolean = reader.IsEmptyElement
+                        While Not emptyAlignPIs AndAlso reader.Read
                             If reader.NodeType = XmlNodeType.Element Then
                                 If reader.Name = "AlignPI" Then
                                     Dim alignPI As New AlignPI
