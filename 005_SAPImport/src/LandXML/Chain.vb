@@ -134,9 +134,9 @@ Public Class Chain
         Dim stringData As String = reader.ReadString
 
         Dim CoordArray() As String
-        ' Splitting on a single space keeps empty entries. "P1  P2" gives P1, an empty string and
-        ' P2, and empty text gives one empty entry. All of them are added in order.
-        CoordArray = stringData.Split(" ")
+        ' Splitting on any whitespace drops empty entries. "P1  P2" gives P1 and P2, and empty
+        ' text gives no entries. All of them are added in order.
+        CoordArray = stringData.Split(DirectCast(Nothing, Char()), System.StringSplitOptions.RemoveEmptyEntries)
         For i As Integer = 0 To CoordArray.Count - 1
             m_Points.Add(CoordArray(i))
         Next
