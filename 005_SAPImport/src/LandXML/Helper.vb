@@ -247,10 +247,14 @@ Public NotInheritable Class Helper
         If input = "INF" Then
             Return -1.0
         Else
-            ' CDbl parses using the current culture's number format, so "1.5" can read differently
-            ' where the decimal separator is a comma. Text that is not a number throws
+            ' The text is parsed with the invariant culture's number format, so "1.5" reads the same
+            ' on every machine. Text that is not a number throws
             ' InvalidCastException.
-            Return CDbl(input)
+            Try
+                Return Double.Parse(If(input, "0"), Globalization.NumberStyles.Float Or Globalization.NumberStyles.AllowThousands, Globalization.CultureInfo.InvariantCulture)
+            Catch ex As FormatException
+                Throw New InvalidCastException(ex.Message, ex)
+            End Try
         End If
     End Function
 
