@@ -128,8 +128,8 @@ Namespace LandXML
         ''' no longer sees them.
         ''' </summary>
         Sub ReadUnsymParaCurve(ByVal reader As XmlReader)
-            m_LengthIn = CType(reader.GetAttribute("lengthIn", ""), Double)
-            m_LengthOut = CType(reader.GetAttribute("lengthOut", ""), Double)
+            m_LengthIn = Convert.ToDouble(reader.GetAttribute("lengthIn", ""), Globalization.CultureInfo.InvariantCulture)
+            m_LengthOut = Convert.ToDouble(reader.GetAttribute("lengthOut", ""), Globalization.CultureInfo.InvariantCulture)
             Desc = reader.GetAttribute("desc", "")
             Dim line As String = reader.ReadString
             ' The text is split on single spaces only, so the first token must be the station and
@@ -138,8 +138,8 @@ Namespace LandXML
             ' than two tokens throws IndexOutOfRangeException.
             Dim data() As String = line.Split(" "c)
 
-            Station = CType(data(0), Double)
-            Elevation = CType(data(1), Double)
+            Station = Convert.ToDouble(data(0), Globalization.CultureInfo.InvariantCulture)
+            Elevation = Convert.ToDouble(data(1), Globalization.CultureInfo.InvariantCulture)
         End Sub
 
     End Class
@@ -212,12 +212,12 @@ Namespace LandXML
         ''' <summary>
         ''' Reads attributes only and never advances the reader, so the caller stays on the
         ''' StaEquation element and handles any move past it. Text that is not a number in staAhead,
-        ''' staBack or staInternal makes CType throw InvalidCastException.
+        ''' staBack or staInternal makes Convert.ToDouble throw FormatException.
         ''' </summary>
         Sub ReadStaEquation(ByVal reader As XmlReader)
-            m_StaAhead = CType(reader.GetAttribute("staAhead", ""), Double)
-            m_StaBack = CType(reader.GetAttribute("staBack", ""), Double)
-            m_StaInternal = CType(reader.GetAttribute("staInternal", ""), Double)
+            m_StaAhead = Convert.ToDouble(reader.GetAttribute("staAhead", ""), Globalization.CultureInfo.InvariantCulture)
+            m_StaBack = Convert.ToDouble(reader.GetAttribute("staBack", ""), Globalization.CultureInfo.InvariantCulture)
+            m_StaInternal = Convert.ToDouble(reader.GetAttribute("staInternal", ""), Globalization.CultureInfo.InvariantCulture)
             m_StaIncrement = Helper.GetStationIncrementDirectionType(reader.GetAttribute("staIncrement", ""))
             m_Desc = reader.GetAttribute("desc", "")
         End Sub

@@ -113,8 +113,8 @@ Public Class CgPoint
         m_ZoneNumber = reader.GetAttribute("zoneNumber", "")
         m_SurveyHorizontalOrder = reader.GetAttribute("surveyHorizontalOrder", "")
         m_SurveyVerticalOrder = reader.GetAttribute("surveyVerticalOrder", "")
-        m_LocalUncertainity = reader.GetAttribute("localUncertainity", "")
-        m_PositionalUncertainity = reader.GetAttribute("positionalUncertainity", "")
+        m_LocalUncertainity = Convert.ToDouble(reader.GetAttribute("localUncertainity", ""), Globalization.CultureInfo.InvariantCulture)
+        m_PositionalUncertainity = Convert.ToDouble(reader.GetAttribute("positionalUncertainity", ""), Globalization.CultureInfo.InvariantCulture)
 
         ' A new Point replaces any earlier one on each call, so Point is always set after a read.
         ' CgPointGroup.GetPoint relies on that.

@@ -126,8 +126,8 @@ Public Class Chain
         If reader.GetAttribute("timeStamp", "") <> Nothing Then m_TimeStamp = reader.GetAttribute("timeStamp", "")
 
         m_Role = Helper.GetSurveyRoleType(reader.GetAttribute("role", ""))
-        ' station converts implicitly to Double, so a non-numeric value throws.
-        m_Station = reader.GetAttribute("station", "")
+        ' station converts to Double, so a non-numeric value throws.
+        m_Station = Convert.ToDouble(reader.GetAttribute("station", ""), Globalization.CultureInfo.InvariantCulture)
         m_Zone = reader.GetAttribute("zone", "")
         m_Status = Helper.GetObservationStatusType(reader.GetAttribute("status", ""))
 

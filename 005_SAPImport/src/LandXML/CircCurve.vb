@@ -37,8 +37,8 @@ Public Class CircCurve
 #End Region
 
     Public Sub ReadCircCurve(ByVal reader As XmlReader)
-        m_Length = reader.GetAttribute("length", "")
-        m_Radius = reader.GetAttribute("radius", "")
+        m_Length = Convert.ToDouble(reader.GetAttribute("length", ""), Globalization.CultureInfo.InvariantCulture)
+        m_Radius = Convert.ToDouble(reader.GetAttribute("radius", ""), Globalization.CultureInfo.InvariantCulture)
         Me.Desc = reader.GetAttribute("desc", "")
 
         Dim stringData As String = reader.ReadString
@@ -47,8 +47,8 @@ Public Class CircCurve
         CoordArray = stringData.Split(" ")
         ' The text is "station elevation": "120.5 34.2" sets Station to 120.5 and Elevation to
         ' 34.2. Fewer than two values throws, and any extra values are ignored.
-        Me.Station = CoordArray(0)
-        Me.Elevation = CoordArray(1)
+        Me.Station = Convert.ToDouble(CoordArray(0), Globalization.CultureInfo.InvariantCulture)
+        Me.Elevation = Convert.ToDouble(CoordArray(1), Globalization.CultureInfo.InvariantCulture)
     End Sub
 End Class
 End Namespace

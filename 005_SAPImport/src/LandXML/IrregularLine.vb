@@ -60,9 +60,9 @@ Namespace LandXML
             Me.Desc = reader.GetAttribute("desc", "")
             Me.State = Helper.GetStateType(reader.GetAttribute("state", ""))
             Me.OID = reader.GetAttribute("oID", "")
-            Me.Length = reader.GetAttribute("length", "")
-            Me.StaStart = reader.GetAttribute("staStart", "")
-            Me.Dir = reader.GetAttribute("dir", "")
+            Me.Length = Convert.ToDouble(reader.GetAttribute("length", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.StaStart = Convert.ToDouble(reader.GetAttribute("staStart", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.Dir = Convert.ToDouble(reader.GetAttribute("dir", ""), Globalization.CultureInfo.InvariantCulture)
             Me.Note = reader.GetAttribute("note", "")
             Me.m_Source = reader.GetAttribute("source", "")
 

@@ -18,8 +18,8 @@ Namespace LandXML
 
             Dim coords As String = reader.ReadString
             Dim aCoords() As String = coords.Split(" ")
-            Me.Station = aCoords(0)
-            Me.Elevation = aCoords(1)
+            Me.Station = Convert.ToDouble(aCoords(0), Globalization.CultureInfo.InvariantCulture)
+            Me.Elevation = Convert.ToDouble(aCoords(1), Globalization.CultureInfo.InvariantCulture)
         End Sub
 #End Region
     End Class

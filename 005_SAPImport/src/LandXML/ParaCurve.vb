@@ -26,13 +26,13 @@ Namespace LandXML
         ''' tag. For example, the text "1200 85.4" gives Station 1200 and Elevation 85.4.
         ''' </summary>
         Public Sub ReadParaCurve(ByVal reader As System.Xml.XmlReader)
-            Me.m_Length = reader.GetAttribute("length", "")
+            Me.m_Length = Convert.ToDouble(reader.GetAttribute("length", ""), Globalization.CultureInfo.InvariantCulture)
             Me.Desc = reader.GetAttribute("desc", "")
 
             Dim coords As String = reader.ReadString
             Dim aCoords() As String = coords.Split(" ")
-            Me.Station = aCoords(0)
-            Me.Elevation = aCoords(1)
+            Me.Station = Convert.ToDouble(aCoords(0), Globalization.CultureInfo.InvariantCulture)
+            Me.Elevation = Convert.ToDouble(aCoords(1), Globalization.CultureInfo.InvariantCulture)
         End Sub
 
 #End Region

@@ -45,8 +45,8 @@ Namespace LandXML
             Dim aCoord() As String = coords.Split(" ")
             For i As Integer = 0 To aCoord.Count - 1 Step 2
                 Dim newPoint As New Point2D
-                newPoint.Station = aCoord(i)
-                newPoint.Elevation = aCoord(i + 1)
+                newPoint.Station = Convert.ToDouble(aCoord(i), Globalization.CultureInfo.InvariantCulture)
+                newPoint.Elevation = Convert.ToDouble(aCoord(i + 1), Globalization.CultureInfo.InvariantCulture)
                 m_Points.Add(newPoint)
             Next
         End Sub

@@ -55,9 +55,9 @@ Namespace LandXML
             Dim aCoord() As String = coords.Split(" ")
             For i As Integer = 0 To aCoord.Count - 1 Step 3
                 Dim newPoint As New Point3D
-                newPoint.Northing = aCoord(i)
-                newPoint.Easting = aCoord(i + 1)
-                newPoint.Elevation = aCoord(i + 2)
+                newPoint.Northing = Convert.ToDouble(aCoord(i), Globalization.CultureInfo.InvariantCulture)
+                newPoint.Easting = Convert.ToDouble(aCoord(i + 1), Globalization.CultureInfo.InvariantCulture)
+                newPoint.Elevation = Convert.ToDouble(aCoord(i + 2), Globalization.CultureInfo.InvariantCulture)
                 m_Points.Add(newPoint)
             Next
         End Sub

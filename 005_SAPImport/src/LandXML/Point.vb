@@ -247,15 +247,15 @@ Namespace LandXML
             If reader.GetAttribute("determinedTimeStamp", "") <> Nothing Then
                 Me.DeterminedTimeStamp = reader.GetAttribute("determinedTimeStamp", "")
             End If
-            ' Numeric attributes go through VB's implicit conversion, which follows the current
-            ' culture's number format. Text that does not parse throws.
-            Me.EllipsoidHeight = reader.GetAttribute("ellipsoidHeight", "")
-            Me.Latitude = reader.GetAttribute("latitude", "")
-            Me.Longitude = reader.GetAttribute("longitude", "")
+            ' Numeric attributes are parsed with the invariant culture, since XML numbers do not
+            ' follow the current culture's number format. Text that does not parse throws.
+            Me.EllipsoidHeight = Convert.ToDouble(reader.GetAttribute("ellipsoidHeight", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.Latitude = Convert.ToDouble(reader.GetAttribute("latitude", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.Longitude = Convert.ToDouble(reader.GetAttribute("longitude", ""), Globalization.CultureInfo.InvariantCulture)
             Me.Zone = reader.GetAttribute("zone", "")
-            Me.NorthingStdError = reader.GetAttribute("northingStdError", "")
-            Me.EastingStdError = reader.GetAttribute("eastingStdError", "")
-            Me.ElevationStdError = reader.GetAttribute("elevationStdError", "")
+            Me.NorthingStdError = Convert.ToDouble(reader.GetAttribute("northingStdError", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.EastingStdError = Convert.ToDouble(reader.GetAttribute("eastingStdError", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.ElevationStdError = Convert.ToDouble(reader.GetAttribute("elevationStdError", ""), Globalization.CultureInfo.InvariantCulture)
 
             Dim coord As String = reader.ReadString
             ' A point given only by pntRef has no text; ImportLandXML looks it up by name.
@@ -264,14 +264,14 @@ Namespace LandXML
             ' empty entries, and those fail conversion.
             Dim temp() As String = coord.Split(" ")
             ' Fewer than two values make temp(1) throw.
-            Me.m_North = temp(0)
-            Me.m_East = temp(1)
+            Me.m_North = Convert.ToDouble(temp(0), Globalization.CultureInfo.InvariantCulture)
+            Me.m_East = Convert.ToDouble(temp(1), Globalization.CultureInfo.InvariantCulture)
             ' Elevation is set only when there are exactly three values. For example, "5000.0
             ' 2000.0 12.5" gives North 5000, East 2000 and Elevation 12.5. With "5000.0 2000.0",
             ' Elevation keeps its previous value, which is 0 on a new Point. Four or more values
             ' also leave Elevation unchanged.
             If temp.Count = 3 Then
-                Me.m_Elevation = temp(2)
+                Me.m_Elevation = Convert.ToDouble(temp(2), Globalization.CultureInfo.InvariantCulture)
             End If
         End Sub
 #End Region

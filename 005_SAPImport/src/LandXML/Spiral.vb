@@ -200,25 +200,25 @@ Namespace LandXML
             Name = reader.GetAttribute("name", "")
             Desc = reader.GetAttribute("desc", "")
             State = Helper.GetStateType(reader.GetAttribute("state", ""))
-            m_Length = CType(reader.GetAttribute("length", ""), Double)
-            ' Radii are passed to Helper.CheckForInfinityValue rather than converted with CType
+            m_Length = Convert.ToDouble(reader.GetAttribute("length", ""), Globalization.CultureInfo.InvariantCulture)
+            ' Radii are passed to Helper.CheckForInfinityValue rather than converted directly
             ' like the other values, since a spiral end that joins a tangent has no finite radius.
             m_RadiusEnd = Helper.CheckForInfinityValue(reader.GetAttribute("radiusEnd", ""))
             m_RadiusStart = Helper.CheckForInfinityValue(reader.GetAttribute("radiusStart", ""))
             m_Rot = Helper.GetRotationDirection(reader.GetAttribute("rot", ""))
             m_SpiType = Helper.GetSpiralType(reader.GetAttribute("spiType", ""))
-            ' Each CType conversion throws InvalidCastException on text that is not a number,
+            ' Each conversion throws FormatException on text that is not a number,
             ' which stops the whole read.
-            m_Chord = CType(reader.GetAttribute("chord", ""), Double)
-            m_Constant = CType(reader.GetAttribute("constant", ""), Double)
-            m_DirEnd = CType(reader.GetAttribute("dirEnd", ""), Double)
-            m_DirStart = CType(reader.GetAttribute("dirStart", ""), Double)
-            m_Theta = CType(reader.GetAttribute("theta", ""), Double)
-            m_TotalY = CType(reader.GetAttribute("totalY", ""), Double)
-            m_TotalX = CType(reader.GetAttribute("totalX", ""), Double)
-            m_StaStart = CType(reader.GetAttribute("staStart", ""), Double)
-            m_TanLong = CType(reader.GetAttribute("tanLong", ""), Double)
-            m_TanShort = CType(reader.GetAttribute("tanShort", ""), Double)
+            m_Chord = Convert.ToDouble(reader.GetAttribute("chord", ""), Globalization.CultureInfo.InvariantCulture)
+            m_Constant = Convert.ToDouble(reader.GetAttribute("constant", ""), Globalization.CultureInfo.InvariantCulture)
+            m_DirEnd = Convert.ToDouble(reader.GetAttribute("dirEnd", ""), Globalization.CultureInfo.InvariantCulture)
+            m_DirStart = Convert.ToDouble(reader.GetAttribute("dirStart", ""), Globalization.CultureInfo.InvariantCulture)
+            m_Theta = Convert.ToDouble(reader.GetAttribute("theta", ""), Globalization.CultureInfo.InvariantCulture)
+            m_TotalY = Convert.ToDouble(reader.GetAttribute("totalY", ""), Globalization.CultureInfo.InvariantCulture)
+            m_TotalX = Convert.ToDouble(reader.GetAttribute("totalX", ""), Globalization.CultureInfo.InvariantCulture)
+            m_StaStart = Convert.ToDouble(reader.GetAttribute("staStart", ""), Globalization.CultureInfo.InvariantCulture)
+            m_TanLong = Convert.ToDouble(reader.GetAttribute("tanLong", ""), Globalization.CultureInfo.InvariantCulture)
+            m_TanShort = Convert.ToDouble(reader.GetAttribute("tanShort", ""), Globalization.CultureInfo.InvariantCulture)
             m_OID = reader.GetAttribute("oID", "")
 
             ' Child elements other than Start, PI and End are read through but ignored, so the
