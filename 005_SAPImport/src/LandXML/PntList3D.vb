@@ -52,7 +52,7 @@ Namespace LandXML
         ''' </summary>
         Public Sub ReadPntList3D(ByVal reader As System.Xml.XmlReader)
             Dim coords As String = reader.ReadString
-            Dim aCoord() As String = coords.Split(" ")
+            Dim aCoord() As String = coords.Split(New Char() {" "c, ControlChars.Tab, ControlChars.Cr, ControlChars.Lf}, System.StringSplitOptions.RemoveEmptyEntries)
             For i As Integer = 0 To aCoord.Count - 1 Step 3
                 Dim newPoint As New Point3D
                 newPoint.Northing = Convert.ToDouble(aCoord(i), Globalization.CultureInfo.InvariantCulture)
