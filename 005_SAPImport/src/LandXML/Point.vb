@@ -235,7 +235,7 @@ Namespace LandXML
             Me.State = Helper.GetStateType(reader.GetAttribute("state", ""))
             Me.PntRef = reader.GetAttribute("pntRef", "")
             ' XML attribute names are case-sensitive, so only this exact spelling is picked up.
-            Me.FeatureRef = reader.GetAttribute("featureref", "")
+            Me.FeatureRef = reader.GetAttribute("featureRef", "")
             Me.PointGeometry = Helper.GetPointGeometryType(reader.GetAttribute("pointGeometry", ""))
             Me.DTMAttribute = Helper.GetDTMAttributeType(reader.GetAttribute("DTMAttribute", ""))
             ' VB treats Nothing as equal to an empty string here. A missing or empty attribute
