@@ -66,9 +66,10 @@ Namespace LandXML
         Public Sub ReadProfile(ByVal reader As System.Xml.XmlReader, ByRef log As ImportLog)
             Me.m_Name = reader.GetAttribute("name", "")
             Me.m_Desc = reader.GetAttribute("desc", "")
-            ' Uses VB's implicit text-to-Double conversion, which follows the current culture's
-            ' number format.
-            Me.m_StaStart = reader.GetAttribute("staStart", "")
+            ' Parses the text with the invariant culture, since XML numbers do not follow the
+            ' current culture's number format.
+            Dim staStart As String = reader.GetAttribute("staStart", "")
+            Me.m_StaStart = If(staStart Is Nothing, 0, Double.Parse(staStart, Globalization.CultureInfo.InvariantCulture))
             Me.m_State = GetStateType(reader.GetAttribute("state", ""))
 
             Do While reader.Read
