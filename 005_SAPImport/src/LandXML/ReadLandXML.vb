@@ -21,6 +21,7 @@ Module ReadLandXML
         Dim response As Boolean = False
         Dim BridgeLibraries As New ImportAlignments
         Dim settings As New XmlReaderSettings
+        Dim reader As XmlReader = Nothing
 
         Try
             model = inModel
@@ -30,8 +31,6 @@ Module ReadLandXML
 
             log.AppendLog("Reading LandXML file: " + fileName)
             log.SetStatusText("Reading LandXML data")
-
-            Dim reader As XmlReader
 
             ' validate against the appropriate schema
             settings.ValidationType = ValidationType.Schema
@@ -114,6 +113,10 @@ Module ReadLandXML
 
             Return response
         Catch ex As Exception
+            If reader IsNot Nothing Then reader.Close()
+            If log IsNot Nothing Then
+                log.AppendLog("ERROR: Failed to read LandXML file: " + ex.Message, LogMessageType.ErrorMsg)
+            End If
             Return False
         End Try
 
