@@ -531,10 +531,10 @@ Public Class Model
         End Get
         Set(ByVal value As Integer)
             ' Both arrays are resized only when m_wghtcns is too short. If m_wghtcnDead is already
-            ' longer, its ReDim Preserve to i cuts off the flags above i.
+            ' longer, it is left as it is, so the flags above i are kept.
             If i > m_wghtcns.GetUpperBound(0) Then
                 ReDim Preserve m_wghtcns(i)
-                ReDim Preserve m_wghtcnDead(i)
+                If i > m_wghtcnDead.GetUpperBound(0) Then ReDim Preserve m_wghtcnDead(i)
             End If
             m_wghtcns(i) = value
         End Set
