@@ -214,6 +214,12 @@ Public Class CytaBexTests
             Assert.False(failed)
             solver.SolveLPSumOfSquares1({1, 1}, {{1, 0}, {1, 0}}, {1, 0}, {"=", "<="}, failed)
             Assert.True(failed)
+            ' the log prints a negative value with five correct decimals, and NaN as NaN
+            CytaBex.Util.PrintVectwLabels(log, {-1234.56, Double.NaN}, {"a", "b"})
+            log.Flush()
+            Dim text As String = log.Encoding.GetString(CType(log.BaseStream, MemoryStream).ToArray())
+            Assert.Contains("-1.23456e+003 a", text)
+            Assert.Contains("NaN b", text)
         End Using
     End Sub
 
