@@ -206,6 +206,9 @@ Public Class ExchangeTests
         Assert.Equal({"DEAD", "LIVE"}, f.RevitLoadCases.Skip(1).Select(Function(c) c.Name))
         Assert.Equal(-4.0, f.RevitPointLoads(1).Fz)
         Assert.Equal(-0.5, f.RevitLineLoads(1).Fzj, 9)
+        ' a cold-formed material takes the next number, not -1
+        model.PropMaterial.SetMaterial("CF50", eMatType.MATERIAL_COLDFORMED)
+        Assert.Equal(2, cRvtMaterial.ProvideNo(model, "CF50", f, eMatType.NoDesign))
     End Sub
 
     <Fact>
@@ -288,6 +291,8 @@ Public Class ExchangeTests
         Assert.Equal(15.0, cRvtLevel.sapCutoffLevels(12).Elevation)
         ' a rising segment breaks at the levels it passes
         Assert.Equal({4.0, 8, 8}, cRvtLevel.BreakIntoSegments(Pt(0, 0, 0), Pt(0, 0, 20)).Select(Function(g) Math.Round(g.mLength, 9)))
+        ' and a falling one at the same levels, from its first point down
+        Assert.Equal({8.0, 8, 4}, cRvtLevel.BreakIntoSegments(Pt(0, 0, 20), Pt(0, 0, 0)).Select(Function(g) Math.Round(g.mLength, 9)))
     End Sub
 
     <Fact>
