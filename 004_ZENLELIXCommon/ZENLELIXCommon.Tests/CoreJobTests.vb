@@ -323,6 +323,7 @@ Public Class CoreJobTests
             For Each Finish In {"OK", "Cancel"}
                 Answering(Sub(d)
                               Dim c = CType(d, fPropGridBaseCollection)
+                              c.ListBox1.SelectedIndex = -1 : c.cmdDelete.PerformClick() : c.cmdAddCopy.PerformClick()
                               c.ListBox1.SelectedIndex = 1 : c.cmdAddCopy.PerformClick()
                               c.cmdAddNew.PerformClick()
                               c.ListBox1.SelectedIndex = 0 : c.cmdDelete.PerformClick()
