@@ -90,6 +90,10 @@ Public Class GraphJobTests
             Assert.Equal(10000.0, y, 3)
             Bmp = CType(Pic(LogY).BackgroundImage, Bitmap)
             Assert.True(Dark(Bmp.GetPixel(LogY.SavedPlotRectangle.Left - 2, Px(LogY, 0, 100).Y)))
+            ' A log range that starts on a decade starts there, with no empty decade below.
+            LogY.YAxis.Min = 10 : LogY.YAxis.Max = 1000 : LogY.DrawNow(True)
+            LogY.GetMouseCoordinates(LogY.SavedPlotRectangle.Left, LogY.SavedPlotRectangle.Bottom, x, y, "", "")
+            Assert.Equal(10.0, y, 3)
             ' With the first curve deleted, the second one's legend row moves up into the first row.
             Dim Col As Integer = Lin.SavedLegendRectangle.X + Lin.BorderPixelsWithText + Lin.SpacePixels + 1
             Dim Row = Function(c As Color) Enumerable.Range(0, 300).First(Function(r) CType(Pic(Lin).BackgroundImage, Bitmap).GetPixel(Col, r).ToArgb = c.ToArgb)
@@ -130,6 +134,12 @@ Public Class GraphJobTests
             G.SnapToFunctionLineType = cGraph.eSnapToFunctionLineType.LineOnly
             Mouse(G, "MouseMove", Px(G, 7.25, 0))
             Assert.Equal(G.MouseCrossHairs.CoordinateX - 5, G.MouseCrossHairs.CoordinateY, 6)
+            ' A curve drawn at twice its values snaps where it is drawn.
+            G.SnapType = cGraph.eSnapType.ToPoints
+            G.PlotFunction(1).ScaleFactorY = 2 : G.DrawNow(True)
+            Mouse(G, "MouseMove", Px(G, 3, -4))
+            Assert.StartsWith("Snapped to 3, -4", Lbl.Text)
+            G.SnapType = cGraph.eSnapType.ToPlotFunctionLine
             ' With no live function to snap to, a horizontal line snap leaves the mouse unsnapped.
             G.PlotFunction(1).Alive = False
             G.SnapToFunctionLineDirection = cGraph.eSnapToFunctionLineDirection.Horizontal
