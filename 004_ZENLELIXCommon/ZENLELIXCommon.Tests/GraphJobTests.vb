@@ -302,6 +302,18 @@ Public Class GraphJobTests
         G.SnapType = cGraph.eSnapType.ToPlotFunctionLine
         G.SetAttributesForPropertyGrid()
         Assert.True(System.ComponentModel.TypeDescriptor.GetProperties(G)("SnapFunction").IsBrowsable)
+        ' Texts cleared in the grid turn the border and legend off and the crosshairs to None.
+        G.Border.Visible = True : G.MouseCrossHairs.CrossHairType = cGraph.eMouseCrossHairType.Both
+        Using f As New fPropGrid
+            f.PropertyGrid1.SelectedObject = G : f.Show()
+            Dim Root As GridItem = f.PropertyGrid1.SelectedGridItem
+            While Root.Parent IsNot Nothing : Root = Root.Parent : End While
+            For Each e In Root.GridItems.Cast(Of GridItem).SelectMany(Function(c) c.GridItems.Cast(Of GridItem)).Where(Function(i) {"Border", "Legend", "MouseCrossHairs"}.Contains(i.PropertyDescriptor.Name))
+                e.PropertyDescriptor.Converter.ConvertFrom(CType(e, System.ComponentModel.ITypeDescriptorContext), Nothing, "")
+            Next
+        End Using
+        Assert.Equal({False, False}, {G.Border.Visible, G.Legend.Visible})
+        Assert.Equal(cGraph.eMouseCrossHairType.None, G.MouseCrossHairs.CrossHairType)
     End Sub
 
 End Class
