@@ -47,11 +47,16 @@ Public Class SAPImportTests
     <Fact>
     Public Sub LandXmlRead_GivesAlignmentsGeometryAndProfiles()
         Dim placed As List(Of String) = PlaceSchemas()
+        ' Read where the decimal separator is a comma: the file's numbers keep their dots.
+        Dim culture As Globalization.CultureInfo = Threading.Thread.CurrentThread.CurrentCulture
+        Threading.Thread.CurrentThread.CurrentCulture = New Globalization.CultureInfo("de-DE")
         Using log As ImportLog = NewLog(FileType.LandXML)
             Dim x As New LandXML.LandXML
             Assert.True(LandXML.ReadLandXML.ReadLandXMLFile(Path.Combine(Data, "alignments.xml"), x, log))
             Dim a = x.AlignmentGroups(0).Alignments
             Assert.Equal(2, a.Count)
+            Assert.Equal(1191.0521, a(0).Length)
+            Assert.Equal(1066.9873, CType(a(0).CoordGeom.Parts(2), LandXML.Line).StartP.North)
             Assert.Equal("Line Curve Line Spiral Curve Spiral Line", String.Join(" ", a(0).CoordGeom.Parts.Select(Function(p) p.PartType.ToString())))
             Assert.Equal(1000.0, a(0).StaStart)
             Dim profile = a(0).Profiles(0).ProfAlign(0).Parts
@@ -62,6 +67,7 @@ Public Class SAPImportTests
             Assert.Equal("P1", start.PntRef)
             Assert.Equal(0.0, start.North)
         End Using
+        Threading.Thread.CurrentThread.CurrentCulture = culture
         placed.ForEach(AddressOf File.Delete)
     End Sub
 
