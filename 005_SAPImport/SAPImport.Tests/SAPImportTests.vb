@@ -224,6 +224,7 @@ Public Class SAPImportTests
     Public Sub UnitFactorsAndFixedColumns()
         Assert.Equal(0.3048, GetLengthFactor(LengthUnit.Foot, LengthUnit.Meter))
         Assert.Equal(4.448221615, GetForceFactor(ForceUnit.Kip, ForceUnit.Kilonewton))
+        Assert.Equal({1000000.0, 0.000001}, {GetForceFactor(ForceUnit.MegaKilogram, ForceUnit.Kilogram), GetForceFactor(ForceUnit.Kilogram, ForceUnit.MegaKilogram)})
         Assert.Equal(57.2957795, GetRotationFactor(RotationUnit.Radian, RotationUnit.Degree))
         ' A scale factor alone cannot turn Fahrenheit into Centigrade.
         Assert.Equal(0.0, GetTemperatureFactor(TemperatureUnit.Fahrenheit, TemperatureUnit.Centigrade))
