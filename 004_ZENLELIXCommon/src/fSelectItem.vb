@@ -26,7 +26,7 @@ Friend Class fSelectItem
         MyBase.WndProc(m)
         ' 0x112 is WM_SYSCOMMAND and 0xF060 is SC_CLOSE. Closing from the title bar is handled as
         ' if Cancel was pressed.
-        If m.Msg = &H112 And m.WParam.ToInt32 = CInt(&HF060) Then
+        If m.Msg = &H112 And (m.WParam.ToInt32 And &HFFF0) = CInt(&HF060) Then
             If Not Me.CancelButton Is Nothing Then Me.CancelButton.PerformClick()
         End If
     End Sub
@@ -97,7 +97,7 @@ Friend Class fSelectItem
 
     Private Sub lstItems_MouseDoubleClick(ByVal sender As Object, ByVal e As System.Windows.Forms.MouseEventArgs) Handles lstItems.MouseDoubleClick
         ' Only a left double-click confirms the selection.
-        If e.Button = MouseButtons.Left Then
+        If e.Button = MouseButtons.Left AndAlso cmdOK.Enabled Then
             cmdOK_Click(sender, New System.EventArgs)
         End If
     End Sub

@@ -126,17 +126,17 @@ Public Class Chain
         If reader.GetAttribute("timeStamp", "") <> Nothing Then m_TimeStamp = reader.GetAttribute("timeStamp", "")
 
         m_Role = Helper.GetSurveyRoleType(reader.GetAttribute("role", ""))
-        ' station converts implicitly to Double, so a non-numeric value throws.
-        m_Station = reader.GetAttribute("station", "")
+        ' station converts to Double, so a non-numeric value throws.
+        m_Station = Convert.ToDouble(reader.GetAttribute("station", ""), Globalization.CultureInfo.InvariantCulture)
         m_Zone = reader.GetAttribute("zone", "")
         m_Status = Helper.GetObservationStatusType(reader.GetAttribute("status", ""))
 
         Dim stringData As String = reader.ReadString
 
         Dim CoordArray() As String
-        ' Splitting on a single space keeps empty entries. "P1  P2" gives P1, an empty string and
-        ' P2, and empty text gives one empty entry. All of them are added in order.
-        CoordArray = stringData.Split(" ")
+        ' Splitting on any whitespace drops empty entries. "P1  P2" gives P1 and P2, and empty
+        ' text gives no entries. All of them are added in order.
+        CoordArray = stringData.Split(DirectCast(Nothing, Char()), System.StringSplitOptions.RemoveEmptyEntries)
         For i As Integer = 0 To CoordArray.Count - 1
             m_Points.Add(CoordArray(i))
         Next
