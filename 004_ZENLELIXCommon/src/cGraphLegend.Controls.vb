@@ -81,8 +81,7 @@ Partial Public Class cGraphLegend
             ' always this text, which ConvertFrom reads back by its first character only.
             CallingObject = CType(value, cGraphLegend) 'Cast parameter into the source object.
 
-            Dim returnString As String = xForm.DBYesNo(CallingObject.Visible) 'Make the first letter in the string.
-            Return returnString
+            Return xForm.DBYesNo(CallingObject.Visible) 'Make the first letter in the string.
 
         End Function
 

@@ -243,8 +243,7 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
         m_Data.Add(value)
 
         ' The new item is always last, so its index is Count - 1.
-        Dim NewIndex As Integer = m_Data.Count - 1
-        Return NewIndex
+        Return m_Data.Count - 1
 
     End Function
 
@@ -297,8 +296,7 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
         GetEnumerator() As IEnumerator _
         Implements IEnumerable.GetEnumerator
 
-        Dim anEnumerator As IEnumerator = m_Data.GetEnumerator()
-        Return anEnumerator
+        Return m_Data.GetEnumerator()
 
     End Function
 

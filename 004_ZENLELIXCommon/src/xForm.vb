@@ -1945,7 +1945,7 @@ ReturnFalse:
 
         ' The label's own spaces become no-break spaces, so Squeeze removes only the padding.
         s = Replace(s, " ", ChrW(160))
-        LenS = CType(Len(s), Integer)
+        LenS = Len(s)
 
         ' The arrays are used from index 1 to LenS. An empty label makes c(1) out of range, so
         ' every label must have at least one character.
