@@ -24,9 +24,8 @@ Friend Class fSelectItem
 
     Protected Overrides Sub WndProc(ByRef m As Message)
         MyBase.WndProc(m)
-        ' 0x112 is WM_SYSCOMMAND and 0xF060 is SC_CLOSE. Closing from the title bar is handled as
-        ' if Cancel was pressed.
-        If m.Msg = &H112 And (m.WParam.ToInt32 And &HFFF0) = CInt(&HF060) Then
+        ' Closing from the title bar is handled as if Cancel was pressed.
+        If m.Msg = xForm.WM_SYSCOMMAND And (m.WParam.ToInt32 And &HFFF0) = xForm.SC_CLOSE Then
             If Not Me.CancelButton Is Nothing Then Me.CancelButton.PerformClick()
         End If
     End Sub
