@@ -102,9 +102,9 @@ Namespace LandXML
             Me.State = Helper.GetStateType(reader.GetAttribute("state", ""))
 
             Me.m_OID = reader.GetAttribute("oID", "")
-            Me.m_Length = ParseDouble(reader.GetAttribute("length", ""))
-            Me.m_StaStart = ParseDouble(reader.GetAttribute("staStart", ""))
-            Me.m_Dir = ParseDouble(reader.GetAttribute("dir", ""))
+            Me.m_Length = Convert.ToDouble(reader.GetAttribute("length", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.m_StaStart = Convert.ToDouble(reader.GetAttribute("staStart", ""), Globalization.CultureInfo.InvariantCulture)
+            Me.m_Dir = Convert.ToDouble(reader.GetAttribute("dir", ""), Globalization.CultureInfo.InvariantCulture)
             Me.m_Note = reader.GetAttribute("note", "")
 
             Do While reader.Read
@@ -120,11 +120,6 @@ Namespace LandXML
                 End If
             Loop
         End Sub
-
-        Private Shared Function ParseDouble(ByVal s As String) As Double
-            If s Is Nothing Then Return 0
-            Return Double.Parse(s, System.Globalization.CultureInfo.InvariantCulture)
-        End Function
 
 #End Region
     End Class

@@ -68,8 +68,7 @@ Namespace LandXML
             Me.m_Desc = reader.GetAttribute("desc", "")
             ' Parses the text with the invariant culture, since XML numbers do not follow the
             ' current culture's number format.
-            Dim staStart As String = reader.GetAttribute("staStart", "")
-            Me.m_StaStart = If(staStart Is Nothing, 0, Double.Parse(staStart, Globalization.CultureInfo.InvariantCulture))
+            Me.m_StaStart = Convert.ToDouble(reader.GetAttribute("staStart", ""), Globalization.CultureInfo.InvariantCulture)
             Me.m_State = GetStateType(reader.GetAttribute("state", ""))
 
             Do While reader.Read
