@@ -139,6 +139,16 @@ Public Class CytaBexTests
         Assert.Empty(Messages)
         Assert.Equal("RT", Ctl(Of TextBox)("LoadOptimizationDataNameTextBox").Text)
         Assert.Equal({"Bridge Force", "BR1", "50.000 Before", "P", "<=", "5"}, Enumerable.Range(0, 6).Select(Function(c) CStr(grid(c, 0).Value)))
+        ' A file that holds some other object in place of the data set is refused before that object is made.
+        Using fs As New FileStream(Path.Combine(Dir, "other.LoadOptData"), FileMode.Create)
+            Dim ser As New Runtime.Serialization.Formatters.Binary.BinaryFormatter
+            For Each o As Object In {"CytaBex", "1.0.0", "1.00", New Version(1, 2)}
+                ser.Serialize(fs, o)
+            Next
+        End Using
+        Click("OpenButton", "other.LoadOptData")
+        Assert.Contains("System.Version", Assert.Single(Messages))
+        Assert.Equal("RT", Ctl(Of TextBox)("LoadOptimizationDataNameTextBox").Text)
     End Sub
 
     <Fact>

@@ -1026,8 +1026,9 @@ Public Class LoadOptimizationDataForm
                 Dim filename As String = OFDiag.FileName
                 Dim fs As System.IO.FileStream = New System.IO.FileStream(filename, System.IO.FileMode.Open)
 
-                'Read data from the file
+                'Read data from the file. Only this program's own data classes are made from it.
                 Dim ser As New System.Runtime.Serialization.Formatters.Binary.BinaryFormatter
+                ser.Binder = New DataFileBinder
                 Dim myStr As String
 
                 'Read Program Name, matches up with "CytaBex"
@@ -1226,6 +1227,22 @@ Public Class LoadOptimizationDataForm
         End If
         'leaving the base load case type alone and base load case name alone (these are fixed parameters)
     End Sub
+
+    ''' <summary>
+    ''' Binds the types named in a data file to the classes of this assembly. Any other type is
+    ''' refused before an object of it is made.
+    ''' </summary>
+    Private Class DataFileBinder
+        Inherits System.Runtime.Serialization.SerializationBinder
+        Public Overrides Function BindToType(ByVal assemblyName As String, ByVal typeName As String) As Type
+            Dim own As System.Reflection.Assembly = GetType(LoadOptimizationDataBase).Assembly
+            Dim t As Type = own.GetType(typeName)
+            If t Is Nothing OrElse New System.Reflection.AssemblyName(assemblyName).Name <> own.GetName().Name Then
+                Throw New System.Runtime.Serialization.SerializationException(typeName & " is not a type of a CytaBex data file.")
+            End If
+            Return t
+        End Function
+    End Class
 
     'Runs the currently built LOD.
     Private Sub RunSapProcesses()
