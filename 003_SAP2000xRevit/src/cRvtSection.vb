@@ -291,7 +291,8 @@ Structure cRvtSection
         b = 0.0 : h = 0.0
         If Not cSxRSection.RetrieveRectangleSectionDimsFromSAP(model, propName, b, h) Then Return False
         ReDim parameters(2)
-        ' The first name receives the depth h and the second receives the width b.
+        ' b receives the depth t3 and h the width t2, so the first name receives the width and
+        ' the second the depth, the order ImportLineSection reads them back in.
         parameters(1).Initialize(paramName1, 0, h)
         parameters(2).Initialize(paramName2, 0, b)
         numberParameters = 2
