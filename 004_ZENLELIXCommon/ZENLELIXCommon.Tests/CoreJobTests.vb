@@ -220,6 +220,10 @@ Public Class CoreJobTests
         End With
         ' 1 kN-s/mm typed is 1000 kN-s/m in the database units.
         Assert.Equal(1000.0, CDbl(cDisplayUnit.SetDisplayValue("1", cDisplayUnit.eType.DampNLTrans)), 9)
+        ' With conversion off, the stored value is shown as it is.
+        xApplication.DisplayUnitSettings.DoNotConvertUnits = True
+        Assert.Equal(1000.0, CDbl(cDisplayUnit.FormatNum(1000.0, cDisplayUnit.eType.DampNLTrans)), 9)
+        xApplication.DisplayUnitSettings.DoNotConvertUnits = False
     End Sub
 
     <Fact>
@@ -351,6 +355,10 @@ Public Class CoreJobTests
         Dim Tools As New cTools
         Tools.Add(New cTool) : Tools.Add(New cTool)
         Assert.Equal(2, Enumerable.Count(Tools))
+        ' An item put in through the interface is owned like one added.
+        Dim Tool As New cTool
+        CType(Tools, IUtilityBaseCollection)(1) = Tool
+        Assert.Same(Tools, Tool.Container)
     End Sub
 
     <Fact>
@@ -480,6 +488,7 @@ Public Class CoreJobTests
     <InlineData("3*2^2-1", 11.0)>
     <InlineData("2^-1", 0.5)>
     <InlineData("10/4-7MOD(3)", 1.5)>
+    <InlineData("(2+3)MOD(3)", 2.0)>
     <InlineData("SIN(30)+COS(60)", 1.0)>
     <InlineData("LN(EXP(2))*LOG10(1000)", 6.0)>
     <InlineData("FACT(5)+RNDUP(2.3)+TRUNC(-2.7)+EVEN(3)", 125.0)>
@@ -499,9 +508,20 @@ Public Class CoreJobTests
     <InlineData("FOO(2)", "Illegal value")>
     Public Sub CalculatorRefusesBadFormulas(Formula As String, Msg As String)
         NewModel()
-        Dim Result As Double, Err As String = ""
-        Assert.False(xApplication.Calculator.CalculateFormula(Formula, True, 0, True, Result, Err))
+        Dim Result As Double, Err As String = "", MyCalculator As New Calculator
+        Assert.False(MyCalculator.CalculateFormula(Formula, True, 0, True, Result, Err))
         Assert.Equal(Msg, Err)
+        MyCalculator.Clone()
+    End Sub
+
+    <Fact>
+    Public Sub CalculatorSplitsRunsAtOperatorsButNotInExponents()
+        NewModel()
+        Dim Items() As String = Nothing, Count As Integer
+        For Each c In {({"(4.32E+03-AE+2)", "( 4.32E+03 - AE + 2 )"}), ({"((2+3)MOD(3))", "( ( 2 + 3 ) MOD ( 3 ) )"})}
+            xApplication.Calculator.ParseFormula(c(0), Items, Count)
+            Assert.Equal(c(1), String.Join(" ", Items.Skip(1).Take(Count)))
+        Next
     End Sub
 
     <Fact>
@@ -516,6 +536,10 @@ Public Class CoreJobTests
         Beams(0).Name = "Girder"
         Assert.Same(Beams(0), Beams("girder"))
         Assert.Null(Beams("Beam"))
+        ' A name another item holds is refused, by renaming or by replacing, and both items stay found.
+        Assert.ThrowsAny(Of Exception)(Sub() Beams(1).Name = "GIRDER")
+        Assert.ThrowsAny(Of Exception)(Sub() Beams(1) = Beam("Girder", 4))
+        Assert.Equal({0, 1}, {Beams.GetIndex("Girder"), Beams.GetIndex("1")})
         Assert.Equal("3", Beams.GetDefaultName())
     End Sub
 

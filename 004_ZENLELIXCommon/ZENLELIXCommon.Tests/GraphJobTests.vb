@@ -171,6 +171,13 @@ Public Class GraphJobTests
             Mouse(G, "MouseDoubleClick", Px(G, 4, 0), MouseButtons.Left, 2)
             G.GetMouseCoordinates(G.SavedPlotRectangle.Right, G.SavedPlotRectangle.Top, x, y, "", "")
             Assert.Equal(10.0, x, 6)
+            ' Zoomed in past the line's first points, a right-click on the line still picks it.
+            Mouse(G, "MouseDown", Px(G, 2.25, -5), MouseButtons.Left)
+            Mouse(G, "MouseMove", Px(G, 7.25, 5), MouseButtons.Left)
+            Mouse(G, "MouseUp", Px(G, 7.25, 5), MouseButtons.Left)
+            Dim OnLine As Point = Px(G, 2.3, -2.7), Args() As Object = {OnLine.X, OnLine.Y, -1}
+            Assert.True(CBool(GetType(cGraph).GetMethod("DoSnapForRightClick", BindingFlags.NonPublic Or BindingFlags.Instance).Invoke(G, Args)))
+            Assert.Equal(1, CInt(Args(2)))
             MyForm.Close()
         End Using
     End Sub

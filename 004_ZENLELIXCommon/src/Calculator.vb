@@ -252,10 +252,6 @@ Public Class Calculator
                 ErrMsg = "Parenthesis"
                 Exit Function
             End If
-            ' Sets are numbered in the order their ( appears, so set 1 is always the wrapper added
-            ' above.
-            m_NumberParenthesisSets = OpenParenthesis
-
             ' Parse formula
             Call ParseFormula(Formula, m_Items, m_NumberItems)
 
@@ -433,6 +429,10 @@ Public Class Calculator
                         End If
                 End Select
             Next i
+
+            ' Sets are numbered in the order their ( appears, so set 1 is always the wrapper added
+            ' above. The count is taken only here, with the storage it sizes.
+            m_NumberParenthesisSets = OpenParenthesis
 
             ' Setup storage
             ReDim m_ParenthesisSet(m_NumberParenthesisSets)
@@ -785,10 +785,11 @@ Public Class Calculator
 
                 Case "+", "-"
                     If L > 1 Then
-                        ' A sign right after E or e stays inside the current run, so 4.32E+03
-                        ' remains one number. str2 holds two characters and so never equals any of
+                        ' A sign right after an E or e that follows a number stays inside the
+                        ' current run, so 4.32E+03 remains one number; after a name such as AE it
+                        ' is an operator. str2 holds two characters and so never equals any of
                         ' the single-character cases, which means nothing is emitted on this path.
-                        If UCase(Mid(msg, L - 1, 1)) = "E" Then
+                        If UCase(Mid(msg, L - 1, 1)) = "E" AndAlso IsNumeric(Trim(Mid(msg, ValueItem1, L - 1 - ValueItem1))) Then
                             If L > 2 Then
                                 str2 = Mid(msg, L - 1, 2)
                                 Select Case str2
@@ -823,12 +824,14 @@ Public Class Calculator
                     ' M1 or MM2IN, are ordinary run characters.
                     If L > 1 And L + 5 <= k Then
                         If UCase(Mid(msg, L, 4)) = "MOD(" Then
-                            m_NumberItems = m_NumberItems + 1
-                            ReDim Preserve m_Items(m_NumberItems)
                             ' Whatever run precedes MOD is emitted as the left operand, ahead of
-                            ' the MOD item.
-                            m_Items(m_NumberItems) = Trim(Mid(msg, ValueItem1, L - ValueItem1))
-                            IsNumeric1 = False
+                            ' the MOD item. After a ) there is no run.
+                            If IsNumeric1 Then
+                                m_NumberItems = m_NumberItems + 1
+                                ReDim Preserve m_Items(m_NumberItems)
+                                m_Items(m_NumberItems) = Trim(Mid(msg, ValueItem1, L - ValueItem1))
+                                IsNumeric1 = False
+                            End If
                             m_NumberItems = m_NumberItems + 1
                             ReDim Preserve m_Items(m_NumberItems)
                             m_Items(m_NumberItems) = "MOD"

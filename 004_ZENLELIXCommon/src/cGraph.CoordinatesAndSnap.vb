@@ -694,16 +694,6 @@ Partial Public Class cGraph
                                     X2 = CInt((Me.m_SavedPlotRectangle.X) + (xMath.ALog10(.PlotPoints.Item(j).X * .ScaleFactorX) - xMath.ALog10(StartXVal)) / (xMath.ALog10(EndXVal) - xMath.ALog10(StartXVal)) * Me.m_SavedPlotRectangle.Width)
                                 End If
 
-                                ' A segment is dropped only when both of its ends lie beyond the
-                                ' same edge. A segment that crosses the plot rectangle with both
-                                ' ends outside it is still tested.
-                                If X1 < Me.m_SavedPlotRectangle.X And X2 < Me.m_SavedPlotRectangle.X Then
-                                    Continue For
-                                End If
-                                If X1 > Me.m_SavedPlotRectangle.X + Me.m_SavedPlotRectangle.Width And X2 > Me.m_SavedPlotRectangle.X + Me.m_SavedPlotRectangle.Width Then
-                                    Continue For
-                                End If
-
                                 If j = 1 Then
                                     If Me.m_YAxis.AxisType = cGraphAxis.eAxisType.Linear Then
                                         Y1 = CInt((Me.m_SavedPlotRectangle.Y + Me.m_SavedPlotRectangle.Height) - (((.PlotPoints.Item(j - 1).Y * .ScaleFactorY) - StartYVal) / (EndYVal - StartYVal)) * Me.m_SavedPlotRectangle.Height)
@@ -725,6 +715,17 @@ Partial Public Class cGraph
                                         Continue For
                                     End If
                                     Y2 = CInt((Me.m_SavedPlotRectangle.Y + Me.m_SavedPlotRectangle.Height) - ((xMath.ALog10(.PlotPoints.Item(j).Y * .ScaleFactorY) - xMath.ALog10(StartYVal)) / (xMath.ALog10(EndYVal) - xMath.ALog10(StartYVal)) * Me.m_SavedPlotRectangle.Height))
+                                End If
+
+                                ' A segment is dropped only when both of its ends lie beyond the
+                                ' same edge, tested once both ends are converted, since the next
+                                ' segment starts from this one's X2 and Y2. A segment that crosses
+                                ' the plot rectangle with both ends outside it is still tested.
+                                If X1 < Me.m_SavedPlotRectangle.X And X2 < Me.m_SavedPlotRectangle.X Then
+                                    Continue For
+                                End If
+                                If X1 > Me.m_SavedPlotRectangle.X + Me.m_SavedPlotRectangle.Width And X2 > Me.m_SavedPlotRectangle.X + Me.m_SavedPlotRectangle.Width Then
+                                    Continue For
                                 End If
 
                                 If Y1 < Me.m_SavedPlotRectangle.Y And Y2 < Me.m_SavedPlotRectangle.Y Then

@@ -124,11 +124,11 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
             Dim temp As T
             temp = MyBase.Item(n)
             ' A case-only change keeps the existing key, since the dictionary already matches it.
-            ' A new name held by another item makes the dictionary Add throw before the slot is
-            ' replaced.
+            ' A new name held by another item makes the dictionary Add throw before the old key is
+            ' removed and the slot is replaced.
             If String.Compare(temp.Name, value.Name, True) <> 0 Then
-                m_SortedData.Remove(temp.Name)
                 m_SortedData.Add(value.Name, n)
+                m_SortedData.Remove(temp.Name)
             End If
             MyBase.Item(n) = value
 
@@ -324,9 +324,9 @@ Public MustInherit Class cModelNamedCollection(Of T As cModelNamed)
         ' Has the name been changed?
         If String.Compare(oldName, name, True) <> 0 Then
 
-            ' Update the dictionary.
-            m_SortedData.Remove(oldName)
+            ' Update the dictionary. A name another item holds throws before the old key goes.
             m_SortedData.Add(name, Index)
+            m_SortedData.Remove(oldName)
 
         End If
     End Sub

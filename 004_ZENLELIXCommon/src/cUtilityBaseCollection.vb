@@ -170,7 +170,9 @@ Public MustInherit Class cUtilityBaseCollection(Of T As cUtilityBase)
             Return m_Data(n)
         End Get
         Set(ByVal value As cUtilityBase)
-            m_Data(n) = TryCast(value, T)
+            ' Through the overridable Item, so the collection owns the value. A value that is not
+            ' a T throws.
+            Me(n) = DirectCast(value, T)
         End Set
     End Property
 
