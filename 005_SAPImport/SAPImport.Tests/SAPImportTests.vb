@@ -81,7 +81,9 @@ Public Class SAPImportTests
         File.WriteAllText(withA3, File.ReadAllText(Path.Combine(Data, "alignments.xml")).Replace("</Alignments>",
             "<Alignment name=""A3"" length=""700"" staStart=""0""><CoordGeom><Line><Start>2000 4000</Start><End>2000 4700</End></Line></CoordGeom>" &
             "<Profile name=""P""><ProfAlign name=""D""><PVI>0 100</PVI><UnsymParaCurve lengthIn=""80"" lengthOut=""40"">200 106</UnsymParaCurve>" &
-            "<UnsymParaCurve lengthIn=""60"" lengthOut=""100"">400 102</UnsymParaCurve><PVI>700 105</PVI></ProfAlign></Profile></Alignment></Alignments>"))
+            "<UnsymParaCurve lengthIn=""60"" lengthOut=""100"">400 102</UnsymParaCurve><PVI>700 105</PVI></ProfAlign></Profile></Alignment>" &
+            "<Alignment name=""A4"" length=""100"" staStart=""0""><CoordGeom><Line><Start>3000 6000</Start><End>3000 6050</End></Line>" &
+            "<Spiral length=""50"" radiusStart=""INF"" radiusEnd=""400"" rot=""cw"" spiType=""clothoid""><Start>3000 6050</Start><PI>3000 6075</PI><End>3001 6100</End></Spiral></CoordGeom></Alignment></Alignments>"))
         Using log As ImportLog = NewLog(FileType.LandXML), t As New Timer With {.Interval = 50}
             Dim x As New LandXML.LandXML
             Assert.True(LandXML.ReadLandXML.ReadLandXMLFile(withA3, x, log))
@@ -111,8 +113,9 @@ Public Class SAPImportTests
             Assert.True(LandXML.ImportLandXML.ImportLandXMLToSAP2000(x, m, log))
         End Using
         placed.ForEach(AddressOf File.Delete)
-        ' The second alignment has no elevation of its own.
-        Assert.Equal({"100", "Not specified", "100"}, elevations)
+        ' The second alignment has no elevation of its own. A4, which ends in a spiral with no curve
+        ' after it, is left out.
+        Assert.Equal({"100", "Not specified", "100", "Not specified"}, elevations)
         Dim lines = Saved(m, "RefLineRec")
         Assert.Equal(3, lines.Count)
         Dim a1 = lines.First(Function(r) r("Name") = "A1")
@@ -228,6 +231,10 @@ Public Class SAPImportTests
         Assert.Equal(57.2957795, GetRotationFactor(RotationUnit.Radian, RotationUnit.Degree))
         ' A scale factor alone cannot turn Fahrenheit into Centigrade.
         Assert.Equal(0.0, GetTemperatureFactor(TemperatureUnit.Fahrenheit, TemperatureUnit.Centigrade))
+        ' The US set comes back after another set.
+        Dim u As New StruCAD3D.Uniti With {.DefaultUnits = "M"c}
+        u.DefaultUnits = "U"c
+        Assert.Equal({LengthUnit.Foot, LengthUnit.Inch}, {u.JointCoordinate, u.MemberProperty})
         Dim m As cSapModel = New SapObject().SapModel
         m.InitializeNewModel(eUnits.kip_ft_F)
         ExtractSAP2000DBUnits(m)

@@ -650,11 +650,10 @@ Module ImportLandXML
                     End If
 
                 Case CoordGeomPartType.Spiral
-                    ' And binds tighter than OrElse. A spiral is accepted when it starts the last
-                    ' three parts, or when a curve and then a spiral follow it.
-                    If align.CoordGeom.Parts.Count - 1 = i + 2 _
-                        OrElse align.CoordGeom.Parts(i + 1).PartType = CoordGeomPartType.Curve _
-                        And align.CoordGeom.Parts(i + 2).PartType = CoordGeomPartType.Spiral Then
+                    ' A spiral is accepted when a curve and then a spiral follow it.
+                    If align.CoordGeom.Parts.Count - 1 >= i + 2 _
+                        AndAlso align.CoordGeom.Parts(i + 1).PartType = CoordGeomPartType.Curve _
+                        AndAlso align.CoordGeom.Parts(i + 2).PartType = CoordGeomPartType.Spiral Then
                         Dim spi1 As Spiral
                         Dim cur As Curve
                         Dim spi2 As Spiral

@@ -224,14 +224,11 @@ Namespace StruCAD3D
                 ' The char is stored before InitializeUnits runs. The "M" and "S" branches never
                 ' write m_defaultUnits, so this line is the only place it takes those values.
                 m_defaultUnits = value
-                ' Only values other than "U" reach InitializeUnits. For "U", just the char is
-                ' stored and every unit field keeps its current value.
-                If value.ToString <> "U" Then
-                    ' Any char other than "M" or "S", including lowercase letters, matches no
-                    ' Case. The units then stay as they were while DefaultUnits reports the new
-                    ' char.
-                    InitializeUnits(value.ToString)
-                End If
+                ' Every value reaches InitializeUnits, so "U" brings the US set back as well.
+                ' Any char other than "U", "M" or "S", including lowercase letters, matches no
+                ' Case. The units then stay as they were while DefaultUnits reports the new
+                ' char.
+                InitializeUnits(value.ToString)
             End Set
         End Property
 
